@@ -1,5 +1,6 @@
 Imports System.Data.SQLite
 Imports Microsoft.Win32
+Imports Generic = System.Collections.Generic
 
 ''' <summary>
 ''' Single cached manager: the dictionary maps every FolderId in PrimeFolders to its folder object,

@@ -42,7 +42,7 @@ Public Class frmMain
     ''' its children to find the element named "Location".
     ''' </summary>
     Private Declare Auto Function AccessibleObjectFromWindow Lib "oleacc.dll" (ByVal hwnd As Integer, ByVal dwId As Integer, ByRef riid As Guid, <MarshalAs(UnmanagedType.IUnknown)> ByRef ppvObject As Object) As Integer
-    Private Declare Auto Function FindWindowEx Lib "user32.dll" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
+    Private Declare Auto Function FindWindowEx Lib "user32.dll" (ByVal hWnd1 As Integer, ByVal hWnd2 As Integer, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpsz1 As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpsz2 As String) As Integer
     Public Declare Auto Function GetForegroundWindow Lib "user32.dll" () As Integer
     Public Declare Auto Function GetWindowText Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal lpString As StringBuilder, ByVal cch As Integer) As Integer
     Public Declare Auto Function GetWindowTextLength Lib "user32.dll" (ByVal hWnd As Integer) As Integer
@@ -403,6 +403,7 @@ Public Class frmMain
         hotkeyID = GlobalAddAtom("Ctrl-Shft")
         result = RegisterHotKey(Handle, hotkeyID, modKeys.CONTROL + modKeys.SHIFT, 0)
 
+        CreateDatabase()
         LoadPrimes()
         ' Each popup is shown once with this form as owner and then hidden, so later code only
         ' toggles Visible on an existing owned window.
@@ -657,14 +658,14 @@ Public Class frmMain
         Timer1.Enabled = True
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
     ''' <summary>
     ''' Toggles between the tray and the last visible layout.
     ''' </summary>
-    Private Sub ShowToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowToolStripMenuItem.Click
         If Me.Visible Then
             ToggleStage(Stages.Tray)
         Else
@@ -1796,8 +1797,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' Scans row by row, left to right, for the first cell with no text. With 8 columns, when row 0
-    ''' is full and (1,0) is empty, Row becomes 1 and Column 0. When every cell is filled, the
-    ''' arguments are left unchanged.
+    ''' is full and (1,0) is empty, Row becomes 1 and Column 0. When every cell is filled, both
+    ''' arguments are set to -1, which the importers test to refuse the import.
     ''' </summary>
     Public Sub NextAvailableCell(ByRef Row As Integer, ByRef Column As Integer)
         For iRow As Integer = 0 To Me.c1gBookmarks.Rows.Count - 1
@@ -1809,6 +1810,8 @@ Public Class frmMain
                 End If
             Next
         Next
+        Row = -1
+        Column = -1
     End Sub
 
     ''' <summary>

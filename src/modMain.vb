@@ -71,6 +71,21 @@ Friend Module modMain
     End Function
 
     ''' <summary>
+    ''' Creates the tables, with the system folders they are seeded with, by running SNM.sql from
+    ''' beside the executable when the database does not hold them yet.
+    ''' </summary>
+    Public Sub CreateDatabase()
+        Using Conn As New SQLiteConnection(ConnString)
+            Dim objCmd As New SQLiteCommand("SELECT COUNT(*) FROM sqlite_master WHERE type = 'table' AND name = 'PrimeFolders';", Conn)
+            Conn.Open()
+            If CInt(objCmd.ExecuteScalar()) = 0 Then
+                objCmd.CommandText = System.IO.File.ReadAllText(System.IO.Path.Combine(My.Application.Info.DirectoryPath, "SNM.sql"))
+                objCmd.ExecuteNonQuery()
+            End If
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' FailIfMissing=false makes SQLite create SNM.db3 in the application folder if it does not
     ''' exist yet.
     ''' </summary>
