@@ -1,3 +1,4 @@
+Imports System.IO
 Imports NUnit.Framework.Api
 Imports NUnit.Framework.Interfaces
 Imports NUnit.Framework.Internal
@@ -5,34 +6,43 @@ Imports NUnit.Framework.Internal
 ''' <summary>
 ''' Runs this assembly's tests on the main thread, so that the program's My.Application sees this
 ''' executable (beside CalsaVel.exe, SNM.sql and the stand-in libraries) as the entry assembly.
-''' Ends with the line "N passed, N failed".
+''' An xdg-open put first on the PATH writes each address the program opens to OpenedLog. An
+''' argument selects tests by a pattern of their full names. Ends with "N passed, N failed".
 ''' </summary>
 Module TestRunner
-    Private Class Listener
-        Implements ITestListener
-        Public Sub TestStarted(test As ITest) Implements ITestListener.TestStarted
-        End Sub
-        Public Sub TestFinished(result As ITestResult) Implements ITestListener.TestFinished
-            If Not result.Test.IsSuite Then
-                Console.WriteLine("{0}  {1}", result.ResultState.Status, result.Test.FullName)
-                If result.ResultState.Status = TestStatus.Failed Then Console.WriteLine(result.Message & vbLf & result.StackTrace)
-            End If
-        End Sub
-        Public Sub TestOutput(output As TestOutput) Implements ITestListener.TestOutput
-        End Sub
-        Public Sub SendMessage(message As TestMessage) Implements ITestListener.SendMessage
-        End Sub
-    End Class
+    Public ReadOnly OpenedLog As String = Path.Combine(Path.GetTempPath(), "opened-" & Process.GetCurrentProcess().Id & ".txt")
 
     <STAThread>
     Function Main(args As String()) As Integer
+        Dim bin As String = Path.Combine(Path.GetTempPath(), "bin-" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(bin)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> " & OpenedLog & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+
         Dim runner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
-        Dim settings As New Dictionary(Of String, Object) From {{FrameworkPackageSettings.RunOnMainThread, True}}
-        runner.Load(GetType(TestRunner).Assembly, settings)
+        runner.Load(GetType(TestRunner).Assembly, New Dictionary(Of String, Object) From {{NUnit.FrameworkPackageSettings.RunOnMainThread, True}})
         Dim filter As TestFilter = TestFilter.Empty
-        If args.Length > 0 Then filter = New NUnit.Framework.Internal.Filters.FullNameFilter(args(0)) With {.IsRegex = True}
-        Dim result As ITestResult = runner.Run(New Listener(), filter)
+        If args.Length > 0 Then filter = TestFilter.FromXml("<filter><test re=""1"">" & Security.SecurityElement.Escape(args(0)) & "</test></filter>")
+        Dim result As ITestResult = runner.Run(TestListener.NULL, filter)
+        Report(result)
+
+        ' Forms left to the finalizers at exit would fail in Mono's GDI+, so they go now.
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            frm.Dispose()
+        Next
         Console.WriteLine("{0} passed, {1} failed", result.PassCount, result.FailCount)
         Return If(result.FailCount = 0 And result.PassCount > 0, 0, 1)
     End Function
+
+    Private Sub Report(ByVal result As ITestResult)
+        If result.ResultState.Status = TestStatus.Failed AndAlso (Not result.Test.IsSuite Or result.ResultState.Site <> FailureSite.Child) Then
+            Console.WriteLine("FAILED {0}{1}{2}{1}{3}", result.Test.FullName, vbLf, result.Message, result.StackTrace)
+        ElseIf Not result.Test.IsSuite Then
+            Console.WriteLine("{0} {1}", result.ResultState.Status, result.Test.FullName)
+        End If
+        For Each child As ITestResult In result.Children
+            Report(child)
+        Next
+    End Sub
 End Module
