@@ -707,7 +707,7 @@ Public Class frmTree
         End If
         If Not String.IsNullOrEmpty(strIdList) Then
             Dim bl As List(Of clsBookmark) = GatherBookmarks(strIdList, False)
-            Clipboard.SetDataObject(bl)
+            Clipboard.SetDataObject(New DataObject(bl))
         End If
     End Sub
 
@@ -733,7 +733,7 @@ Public Class frmTree
         If Not String.IsNullOrEmpty(strIdList) Then
             Dim bm As clsBookmarkManager = clsBookmarkManager.Instance
             Dim bl As List(Of clsBookmark) = GatherBookmarks(strIdList, True)
-            Clipboard.SetDataObject(bl)
+            Clipboard.SetDataObject(New DataObject(bl))
             For Each b As clsBookmark In bl
                 If b.Locked Then
                     Continue For

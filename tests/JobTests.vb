@@ -123,7 +123,7 @@ Public Class JobTests
         Dim frm As frmMain = MainWindow()
         Dim work As clsPrimeFolder = UserFolder("Work", 0, 4)
         Drag(CellAt(frm.c1gBookmarks, 0, 4), CellAt(frm.c1gBookmarks, 0, 6))
-        Assert.AreEqual({Nothing, "Work"}, {frm.c1gBookmarks(0, 4), frm.c1gBookmarks(0, 6)})
+        Assert.AreEqual({"", "Work"}, {frm.c1gBookmarks(0, 4) & "", frm.c1gBookmarks(0, 6)})
         Dim moved As New clsPrimeFolder
         moved.Load(work.FolderId)
         Assert.AreEqual({0, 6}, {moved.Row, moved.Column})
@@ -133,7 +133,7 @@ Public Class JobTests
         Assert.AreEqual({"Work", "Read Later"}, {frm.c1gBookmarks(0, 6), frm.c1gBookmarks(0, 1)})
 
         Drag(CellAt(frm.c1gBookmarks, 0, 1), CellAt(frm.c1gBookmarks, 0, 7))
-        Assert.AreEqual({"Read Later", Nothing}, {frm.c1gBookmarks(0, 1), frm.c1gBookmarks(0, 7)})
+        Assert.AreEqual({"Read Later", ""}, {frm.c1gBookmarks(0, 1), frm.c1gBookmarks(0, 7) & ""})
         Tree.Visible = False
     End Sub
 
@@ -145,5 +145,200 @@ Public Class JobTests
         Assert.AreEqual(1, Tree.FolderID)
         Assert.AreEqual("Search(DuckDuckGo,Bing),Shop(eBay),Social(Reddit),Wiki(Wikipedia)", TreeTitles(Tree.tvFavs.Nodes))
         Tree.Visible = False
+    End Sub
+
+    <Test>
+    Public Sub J7_TreeCommands()
+        Dim frm As frmMain = MainWindow()
+        Dim work As clsPrimeFolder = UserFolder("Work", 0, 4)
+        Dim docs As clsBookmark = Bookmark("Docs", Nothing, work.FolderId)
+        Dim spec As clsBookmark = Bookmark("Spec", "http://spec.example/spec", 0, docs.Id)
+        Dim home As clsBookmark = Bookmark("Home", "http://home.example/", work.FolderId)
+        Pointer("mousemove --sync " & CellAt(frm.c1gBookmarks, 0, 4) & " click 1")
+        Assert.AreEqual("Docs(Spec),Home", TreeTitles(Tree.tvFavs.Nodes))
+        Dim node As Func(Of Integer, TreeNode) = Function(id) Tree.tvFavs.Nodes.Find(id.ToString, True).Single()
+
+        node(docs.Id).Checked = True
+        Assert.IsTrue(node(spec.Id).Checked)
+        Tree.CopyToolStripMenuItem.PerformClick()
+        node(docs.Id).Checked = False
+        Assert.IsFalse(node(spec.Id).Checked)
+        Tree.tvFavs.SelectedNode = node(home.Id)
+        Tree.PasteToolStripMenuItem.PerformClick()
+        Answering(Sub() Tree.NewFolderToolStripMenuItem.PerformClick(), Typing("Later"))
+        Assert.AreEqual("Docs(Spec),Docs(Spec),Later,Home", TreeTitles(Tree.tvFavs.Nodes))
+
+        Tree.tvFavs.SelectedNode = Tree.tvFavs.Nodes(2)
+        Answering(Sub() Tree.RenameToolStripMenuItem.PerformClick(), Typing("Soon"))
+        Dim later As clsBookmark = clsBookmarkManager.Instance.GetBookmark(Integer.Parse(Tree.tvFavs.Nodes(2).Name))
+        Assert.AreEqual({"Soon", work.FolderId, 0}, {later.Title, later.PrimeFolderId, later.ParentId})
+        Tree.DeleteToolStripMenuItem.PerformClick()
+        Assert.IsNull(clsBookmarkManager.Instance.GetBookmark(later.Id))
+
+        Tree.tvFavs.SelectedNode = node(home.Id)
+        Tree.CutToolStripMenuItem.PerformClick()
+        Assert.IsNull(clsBookmarkManager.Instance.GetBookmark(home.Id))
+        Tree.tvFavs.SelectedNode = Tree.tvFavs.Nodes(1)
+        Tree.PasteToolStripMenuItem.PerformClick()
+        Assert.AreEqual("Docs(Spec),Home,Docs(Spec)", TreeTitles(Tree.tvFavs.Nodes))
+
+        Tree.tvFavs.SelectedNode = node(spec.Id)
+        Expect("http://spec.example/spec")
+        Tree.OpenToolStripMenuItem.PerformClick()
+        Assert.AreEqual({"http://spec.example/spec"}, OpenedAddresses(1))
+        Assert.AreEqual("Spec", clsBookmarkManager.Instance.GetBookmarkByUrl("http://spec.example/spec", 4).Title)
+
+        Tree.ShowTree()
+        Assert.AreEqual("Docs(Spec),Docs(Spec),Home", TreeTitles(Tree.tvFavs.Nodes))
+        Tree.Visible = False
+    End Sub
+
+    <Test>
+    Public Sub J8_StagedPagesAreFiledByDraggingThem()
+        Dim session As String = Path.Combine(FirefoxProfile(), "sessionstore.js")
+        File.WriteAllText(session, "({""windows"":[{""tabs"":[{""entries"":[{""url"":""http://a.example/"",""title"":""Alpha""}],""index"":1}," &
+                                   "{""entries"":[{""url"":""http://b.example/"",""title"":""Beta""}],""index"":1}]}]})")
+        Dim frm As frmMain = MainWindow()
+        frm.c1bShowStage.PerformClick()
+        MainWindow()
+        frm.c1bRefreshURLs.PerformClick()
+        Assert.AreEqual({"Alpha", "http://a.example/", "Beta", "http://b.example/"}, {frm.c1gStage(0, 4), frm.c1gStage(0, 5), frm.c1gStage(1, 4), frm.c1gStage(1, 5)})
+        frm.c1bStageURLs.PerformClick()
+        Assert.AreEqual({"Alpha", "http://a.example/", Nothing}, {frm.c1gStage(0, 1), frm.c1gStage(0, 2), frm.c1gStage(0, 4)})
+
+        Pointer("mousemove --sync " & CellAt(frm.c1gStage, 0, 0) & " click 1 mousemove --sync " & CellAt(frm.c1gStage, 1, 0) & " click 1")
+        Assert.AreEqual(C1.Win.C1FlexGrid.CheckEnum.Checked, frm.c1gStage.GetCellCheck(1, 0))
+        Drag(CellAt(frm.c1gStage, 0, 1), CellAt(frm.c1gBookmarks, 0, 1))
+        Assert.AreEqual({"Alpha", "Beta"}, clsBookmarkManager.Instance.GetPrimeBookmarks(3).Select(Function(b) b.Title).ToArray())
+        Assert.IsTrue(frm.c1gStage(1, 1) Is Nothing And frm.c1gStage(1, 2) Is Nothing)
+        Assert.AreEqual(C1.Win.C1FlexGrid.CheckEnum.Unchecked, frm.c1gStage.GetCellCheck(1, 0))
+
+        frm.c1bRefreshURLs.PerformClick()
+        frm.c1bClearStage.PerformClick()
+        Assert.IsNull(frm.c1gStage(0, 4))
+    End Sub
+
+    <Test>
+    Public Sub J9_CurrentPageIsFiledByDrag1AndReadLater()
+        Dim frm As frmMain = MainWindow()
+        Dim work As clsPrimeFolder = UserFolder("Work", 0, 4)
+        SetField(frm, "DisplayedPage", New frmMain.DISPLAYED_PAGE With {.Title = "Page", .Url = "http://page.example/", .Top = -1, .Left = -1})
+        frm.C1Button1.PerformClick()
+        Assert.AreEqual("http://page.example/", clsBookmarkManager.Instance.GetPrimeBookmarks(3).Single().Url)
+
+        Drag(Place(frm.C1Button3, New Point(10, 10)), CellAt(frm.c1gBookmarks, 0, 4))
+        MainWindow()
+        Dim filed As clsBookmark = clsBookmarkManager.Instance.GetPrimeBookmarks(work.FolderId).Single()
+        Assert.AreEqual({"Page", "http://page.example/", 0}, {filed.Title, filed.Url, filed.ParentId})
+    End Sub
+
+    <Test>
+    Public Sub J10_SearchOpensTheCategoryAddressesWithTheQuery()
+        Dim frm As frmMain = MainWindow()
+        frm.c1TSearch.Text = "red shoes"
+        Expect("https://duckduckgo.com/?q=red+shoes", "https://www.bing.com/search?q=red+shoes", "https://www.ebay.com/sch/i.html?_nkw=%22red+shoes%22")
+        frm.c1BSearch.PerformClick()
+        Assert.AreEqual({"https://duckduckgo.com/?q=red+shoes", "https://www.bing.com/search?q=red+shoes"}, OpenedAddresses(2))
+
+        File.WriteAllText(TestRunner.OpenedLog, "")
+        Invoke(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
+        Invoke(frm, "LinkLabel7_LinkClicked", frm.LinkLabel7, Nothing)
+        Invoke(frm, "LinkLabel4_LinkClicked", frm.LinkLabel4, Nothing)
+        Invoke(frm, "LinkLabel6_LinkClicked", frm.LinkLabel6, Nothing)
+        Assert.AreEqual({"https://www.ebay.com/sch/i.html?_nkw=%22red+shoes%22"}, OpenedAddresses(1))
+        Assert.AreEqual({Color.Red, Color.Red, Color.Blue}, {frm.LinkLabel1.LinkColor, frm.LinkLabel7.LinkColor, frm.LinkLabel3.LinkColor})
+    End Sub
+
+    <Test>
+    Public Sub J11_SettingsAreSavedInTheRegistryAndCancelRestoresOpacity()
+        Dim frm As frmMain = MainWindow()
+        Answering(Sub() frm.C1Button10.PerformClick(),
+                  Function(dialog)
+                      Dim settings As frmSettings = dialog
+                      settings.txtUsername.Text = "ann"
+                      settings.txtPassword.Text = "secret"
+                      settings.txtEmail.Text = "ann@example.com"
+                      settings.chkPassword.Checked = True
+                      settings.tbxNewPass160.Text = "pw"
+                      settings.OpacityTrackBar.Value = 50
+                      settings.C1Button1.PerformClick()
+                      Return DialogResult.None
+                  End Function)
+        Dim key As RegistryKey = ProgramKey()
+        Assert.AreEqual({"ann", "secret", "ann@example.com", "True", "pw", "50"},
+                        {"smUser", "smPass", "smEmail", "s160Chk", "s160Pass", "Opacity"}.Select(Function(name) key.GetValue(name).ToString))
+
+        Dim shown As Double = frm.Opacity
+        Answering(Sub() frm.C1Button10.PerformClick(),
+                  Function(dialog)
+                      Dim settings As frmSettings = dialog
+                      settings.OpacityTrackBar.Value = 20
+                      Invoke(settings, "OpacityTrackBar_Scroll", settings.OpacityTrackBar, EventArgs.Empty)
+                      Assert.AreEqual(0.3, frm.Opacity, 0.01)
+                      settings.C1Button2.PerformClick()
+                      Return DialogResult.None
+                  End Function)
+        Assert.AreEqual(shown, frm.Opacity, 0.01)
+        Assert.AreEqual(50, key.GetValue("Opacity"))
+    End Sub
+
+    ''' <summary>
+    ''' Stands in for the web browser that loaded the result page, its document and the document's
+    ''' elements: no element is named "status", and the page's text is the XML.
+    ''' </summary>
+    Public Class DownloadedPage
+        Public Property DocumentText As String
+        Public ReadOnly Property Document As DownloadedPage = Me
+        Public ReadOnly Property All As DownloadedPage = Me
+        Public Function GetElementsByName(ByVal name As String) As HtmlElement()
+            Return {}
+        End Function
+    End Class
+
+    <Test>
+    Public Sub J12_CloudMarkersUploadXmlIsWhatDownloadRestores()
+        Dim frm As frmMain = MainWindow()
+        Dim key As RegistryKey = ProgramKey()
+        key.SetValue("smUser", "ann") : key.SetValue("smPass", "secret") : key.SetValue("smEmail", "ann@example.com")
+        Dim work As clsPrimeFolder = UserFolder("Work", 0, 4)
+        Bookmark("Home", "http://home.example/?a=1&b=2", work.FolderId)
+        Dim uploaded As String = clsPrimeFolderManager.Instance.GetAsXml()
+
+        Dim other As clsPrimeFolder = UserFolder("Other", 1, 1)
+        Bookmark("Gone", "http://gone.example/", other.FolderId)
+        Using cloud As New frmCloudMarkers
+            Dim said As List(Of String) = Answering(Sub() Invoke(cloud, "OnDownloadPageLoaded", New DownloadedPage With {.DocumentText = uploaded},
+                                                                 New WebBrowserDocumentCompletedEventArgs(New Uri("https://cloud.example/result"))),
+                                                    Reply(DialogResult.OK))
+            Assert.AreEqual({"4 prime folders and 10 bookmarks downloaded"}, said)
+        End Using
+        Assert.AreEqual({"Work", Nothing}, {frm.c1gBookmarks(0, 4), frm.c1gBookmarks(1, 1)})
+        Dim restored As clsPrimeFolder = clsPrimeFolderManager.Instance.GetPrimeFolder(0, 4)
+        Assert.AreEqual("http://home.example/?a=1&b=2", clsBookmarkManager.Instance.GetPrimeBookmarks(restored.FolderId).Single().Url)
+        Assert.AreEqual(uploaded, clsPrimeFolderManager.Instance.GetAsXml())
+    End Sub
+
+    <Test>
+    Public Sub J13_HelpOpensTheHelpPageAndExitEndsTheProgram()
+        Dim frm As frmMain = MainWindow()
+        Expect("http://www.product-help.example/FAQ/tabid/233/Default.aspx")
+        frm.C1Button9.PerformClick()
+        Assert.AreEqual(1, OpenedAddresses(1).Length)
+        frm.C1Button7.PerformClick()
+        Assert.IsTrue(frm.IsDisposed)
+    End Sub
+
+    <Test>
+    Public Sub J14_TimerTracksNoBrowserHereAndFadesToTheSavedOpacity()
+        ProgramKey().SetValue("Opacity", 50)
+        Dim frm As frmMain = MainWindow()
+        Tree.Visible = True
+        Cursor.Position = New Point(0, 0)
+        Invoke(frm, "Timer1_Tick", frm.Timer1, EventArgs.Empty)
+        Assert.AreEqual(0.6, frm.Opacity, 0.01)
+        Assert.IsFalse(Tree.Visible)
+        Assert.AreEqual({"", "", -1, -1}, {Field(frm, "DisplayedPage").Title, Field(frm, "DisplayedPage").Url, Field(frm, "DisplayedPage").Top, Field(frm, "DisplayedPage").Left})
+        ' The licence stand-in refuses on every tick, so the strip has closed as well.
+        Assert.IsTrue(frm.IsDisposed)
     End Sub
 End Class

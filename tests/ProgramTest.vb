@@ -146,7 +146,22 @@ Public MustInherit Class ProgramTest
                End Function
     End Function
 
-    ''' <summary>The addresses handed to the shell so far, waiting up to five seconds for count.</summary>
+    ''' <summary>
+    ''' Prepares for the program to open these addresses. Mono 6.8 never hands an address to
+    ''' xdg-open (it finds it, then gives up), so Process.Start(address) succeeds only where a
+    ''' program of that name exists; Mono looks first in the current folder, where this puts one for
+    ''' each address that writes it to the log. An address not expected makes Process.Start fail.
+    ''' </summary>
+    Protected Shared Sub Expect(ParamArray addresses() As String)
+        For Each address As String In addresses
+            Dim opener As String = Path.Combine(Environment.CurrentDirectory, address)
+            Directory.CreateDirectory(Path.GetDirectoryName(opener))
+            File.WriteAllText(opener, "#!/bin/sh" & vbLf & "echo '" & address & "' >> " & TestRunner.OpenedLog & vbLf)
+            Process.Start("chmod", "+x """ & opener & """").WaitForExit()
+        Next
+    End Sub
+
+    ''' <summary>The addresses opened so far, waiting up to five seconds for count.</summary>
     Protected Shared Function OpenedAddresses(ByVal count As Integer) As String()
         Dim lines() As String = {}
         For i As Integer = 1 To 100
@@ -168,12 +183,28 @@ Public MustInherit Class ProgramTest
     End Function
 
     <TearDown>
-    Public Sub ClearProgramKey()
+    Public Sub ClearSettings()
         Dim key As RegistryKey = ProgramKey()
         For Each name As String In key.GetValueNames()
             key.DeleteValue(name)
         Next
+        Registry.LocalMachine.DeleteSubKeyTree("Software\Mozilla", False)
+        Environment.SetEnvironmentVariable("AppData", Nothing)
     End Sub
+
+    ''' <summary>
+    ''' A Firefox profile where clsImportFF.FFPath looks for it: the registry's CurrentVersion key,
+    ''' AppData\Mozilla\Firefox\profiles.ini naming the profile folder, which is returned.
+    ''' </summary>
+    Protected Shared Function FirefoxProfile() As String
+        Dim appData As String = Path.Combine(Path.GetTempPath(), "appdata-" & Guid.NewGuid().ToString("N"))
+        Dim profile As String = Path.Combine(appData, "Mozilla", "Firefox", "Profiles", "test.default")
+        Directory.CreateDirectory(profile)
+        File.WriteAllText(Path.Combine(appData, "Mozilla", "Firefox", "profiles.ini"), "[Profile0]" & vbLf & "Name=default" & vbLf & "Path=Profiles/test.default" & vbLf)
+        Environment.SetEnvironmentVariable("AppData", appData)
+        Registry.LocalMachine.CreateSubKey("Software\Mozilla\Mozilla Firefox").SetValue("CurrentVersion", "3.6")
+        Return profile
+    End Function
 
     Protected Shared Function Bookmark(ByVal title As String, ByVal url As String, ByVal primeId As Integer, Optional ByVal parentId As Integer = 0) As clsBookmark
         Dim bm As New clsBookmark With {.Title = title, .Url = url, .PrimeFolderId = primeId, .ParentId = parentId}

@@ -6,19 +6,15 @@ Imports NUnit.Framework.Internal
 ''' <summary>
 ''' Runs this assembly's tests on the main thread, so that the program's My.Application sees this
 ''' executable (beside CalsaVel.exe, SNM.sql and the stand-in libraries) as the entry assembly.
-''' An xdg-open put first on the PATH writes each address the program opens to OpenedLog. An
-''' argument selects tests by a pattern of their full names. Ends with "N passed, N failed".
+''' The tests run in a folder of their own (see ProgramTest.Expect). An argument selects tests by a
+''' pattern of their full names. Ends with "N passed, N failed".
 ''' </summary>
 Module TestRunner
     Public ReadOnly OpenedLog As String = Path.Combine(Path.GetTempPath(), "opened-" & Process.GetCurrentProcess().Id & ".txt")
 
     <STAThread>
     Function Main(args As String()) As Integer
-        Dim bin As String = Path.Combine(Path.GetTempPath(), "bin-" & Process.GetCurrentProcess().Id)
-        Directory.CreateDirectory(bin)
-        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> " & OpenedLog & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "run-" & Process.GetCurrentProcess().Id)).FullName
 
         Dim runner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
         runner.Load(GetType(TestRunner).Assembly, New Dictionary(Of String, Object) From {{NUnit.FrameworkPackageSettings.RunOnMainThread, True}})
