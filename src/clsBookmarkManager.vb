@@ -51,13 +51,7 @@ Public Class clsBookmarkManager
     ''' Returns Nothing when no bookmark is stored under the id.
     ''' </summary>
     Public Function GetBookmark(ByVal _id As Integer) As clsBookmark
-        Dim bookmark As New clsBookmark
-        Try
-            bookmark.Load(_id)
-        Catch ex As DataException
-            Return Nothing
-        End Try
-        Return bookmark
+        Return LoadBookmarks("SELECT ID FROM Bookmarks WHERE ID = @value;", _id).FirstOrDefault()
     End Function
 
     ''' <summary>
@@ -78,15 +72,16 @@ Public Class clsBookmarkManager
     ''' The prime folder's item with that URL, or Nothing when the folder has none.
     ''' </summary>
     Public Function GetBookmarkByUrl(ByVal _url As String, ByVal _primeId As Integer) As clsBookmark
+        Dim objId As Object
         Using Conn As New SQLiteConnection(ConnString)
             Dim objCmd As New SQLiteCommand("SELECT ID FROM Bookmarks WHERE URL = @url AND PrimeId = @prime;", Conn)
             objCmd.Parameters.AddWithValue("@url", _url)
             objCmd.Parameters.AddWithValue("@prime", _primeId)
             Conn.Open()
-            Dim objId As Object = objCmd.ExecuteScalar()
-            If objId Is Nothing Then Return Nothing
-            Return GetBookmark(Integer.Parse(objId.ToString))
+            objId = objCmd.ExecuteScalar()
         End Using
+        If objId Is Nothing Then Return Nothing
+        Return GetBookmark(Integer.Parse(objId.ToString))
     End Function
 
     ''' <summary>
@@ -111,7 +106,8 @@ Public Class clsBookmarkManager
 
     ''' <summary>
     ''' Runs a query that selects ids, with @value bound to nValue where it uses one, and loads a
-    ''' bookmark for each id.
+    ''' bookmark for each id. The query's connection is closed before the loads, so the pool never
+    ''' holds more than one connection and GetNewID reads the insert of the connection that made it.
     ''' </summary>
     Private Function LoadBookmarks(ByVal strSQL As String, ByVal nValue As Integer) As List(Of clsBookmark)
         Dim lstIds As New List(Of Integer)

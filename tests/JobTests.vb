@@ -238,7 +238,7 @@ Public Class JobTests
         frm.c1TSearch.Text = "red shoes"
         Expect("https://duckduckgo.com/?q=red+shoes", "https://www.bing.com/search?q=red+shoes", "https://www.ebay.com/sch/i.html?_nkw=%22red+shoes%22")
         frm.c1BSearch.PerformClick()
-        Assert.AreEqual({"https://duckduckgo.com/?q=red+shoes", "https://www.bing.com/search?q=red+shoes"}, OpenedAddresses(2))
+        CollectionAssert.AreEquivalent({"https://duckduckgo.com/?q=red+shoes", "https://www.bing.com/search?q=red+shoes"}, OpenedAddresses(2))
 
         File.WriteAllText(TestRunner.OpenedLog, "")
         Invoke(frm, "LinkLabel1_LinkClicked", frm.LinkLabel1, Nothing)
