@@ -84,6 +84,8 @@ Public Class clsImportFF
             ' from its own Date.Now call.
             intPrime = Me.AddPrimeFolder(intRow, intColumn, $"Imported Bookmarks ({Date.Now})")
             intFolder = Me.AddFolder(0, "Imported Bookmarks (" & Date.Now & ")", intPrime)
+            ' Draws the new cell, so that it is taken before the next import looks for a free one.
+            frmMain.LoadPrime(intRow, intColumn)
         Else
             frmMain.DisplayError("Please clear a grid cell to make room for imported bookmarks.")                '*** Please do not localize this string!
         End If

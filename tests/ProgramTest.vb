@@ -207,7 +207,11 @@ Public MustInherit Class ProgramTest
         Directory.CreateDirectory(profile)
         File.WriteAllText(Path.Combine(appData, "Mozilla", "Firefox", "profiles.ini"), "[Profile0]" & vbLf & "Name=default" & vbLf & "Path=Profiles/test.default" & vbLf)
         Environment.SetEnvironmentVariable("AppData", appData)
-        Registry.LocalMachine.CreateSubKey("Software\Mozilla\Mozilla Firefox").SetValue("CurrentVersion", "3.6")
+        ' Flushed now: Mono would write it a few seconds later, after the teardown removed it.
+        Using firefox As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Mozilla\Mozilla Firefox")
+            firefox.SetValue("CurrentVersion", "3.6")
+            firefox.Flush()
+        End Using
         Return profile
     End Function
 

@@ -208,6 +208,20 @@ Public Class RuleTests
     End Sub
 
     <Test>
+    Public Sub SettingsTopicLinksSwitchThePanels()
+        Using settings As New frmSettings
+            settings.Show()
+            Dim panels() As Panel = {settings.pnlImportExport, settings.pnlSocialMarkers, settings.pnlShow160, settings.pnlAppearance}
+            For i As Integer = 3 To 0 Step -1
+                Dim page As C1.Win.C1Command.C1TopicPage = settings.C1TopicBar1.Pages(0)
+                Invoke(settings, "C1TopicBar1_LinkClick", settings.C1TopicBar1, New C1.Win.C1Command.C1TopicBarClickEventArgs(page, page.Links(i)))
+                Assert.AreEqual(i, Array.FindIndex(panels, Function(p) p.Visible))
+                Assert.AreEqual(1, panels.Count(Function(p) p.Visible))
+            Next
+        End Using
+    End Sub
+
+    <Test>
     Public Sub EmptyAnswersChangeNothing()
         Dim frm As frmMain = MainWindow()
         Pointer("mousemove --sync " & CellAt(frm.c1gBookmarks, 0, 5) & " click 3")
