@@ -1177,6 +1177,11 @@ Public Class frmMain
     ''' Drag1Bookmark.
     ''' </summary>
     Private Sub C1Button3_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles C1Button3.MouseDown
+        ' Timer2's interval is 3000 ms; if it fires during the drag, before MouseUp or MouseLeave
+        ' stops it, Timer2_Tick widens the panel to stage Eighty so more folder cells can take the
+        ' drop.
+        Timer2.Enabled = True
+
         If Not IsNothing(DisplayedPage) Then
 
 
@@ -1193,11 +1198,6 @@ Public Class frmMain
 
             C1Button3.DoDragDrop(dragInfo, DragDropEffects.Copy)
         End If
-
-        ' Timer2's interval is 3000 ms; if it fires before MouseUp or MouseLeave stops it,
-        ' Timer2_Tick widens the panel to stage Eighty so more folder cells can take the drop.
-        Timer2.Enabled = True
-
 
     End Sub
 
