@@ -298,6 +298,16 @@ Public Class JobTests
     <Test>
     Public Sub J12_CloudMarkersUploadXmlIsWhatDownloadRestores()
         Dim frm As frmMain = MainWindow()
+        ' The button's dialog: its web form has no engine under Mono, so Upload navigates nowhere.
+        Assert.AreEqual({"CloudMarkers"}, Answering(Sub() frm.c1bSocialMarkers.PerformClick(),
+                                                    Function(dialog)
+                                                        Dim cloud As frmCloudMarkers = dialog
+                                                        cloud.radUpload.Checked = True
+                                                        cloud.btnOK.PerformClick()
+                                                        cloud.btnCancel.PerformClick()
+                                                        Return DialogResult.None
+                                                    End Function))
+        MainWindow()
         Dim key As RegistryKey = ProgramKey()
         key.SetValue("smUser", "ann") : key.SetValue("smPass", "secret") : key.SetValue("smEmail", "ann@example.com")
         Dim work As clsPrimeFolder = UserFolder("Work", 0, 4)
