@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.IO
 
 ''' <summary>
@@ -59,6 +60,19 @@ Public Class ImportTests
         Assert.AreEqual({Asked, Done}, Import(Function(s) s.radFirefox12))
         Assert.AreEqual("Work(Tom & ""Jerry"",Deep(D)),Top", ImportedTree())
         Assert.AreEqual("Tom & ""Jerry""", clsBookmarkManager.Instance.GetBookmarkByUrl("http://a.example/x", 0).Title)
+    End Sub
+
+    <Test>
+    Public Sub FirefoxPlacesNestsFoldersAndSkipsUntitledRows()
+        Using places As New SQLite.SQLiteConnection("Data Source=" & Path.Combine(FirefoxProfile(), "places.sqlite"))
+            places.Open()
+            Call New SQLite.SQLiteCommand("CREATE TABLE moz_bookmarks (id INTEGER PRIMARY KEY, type INTEGER, fk INTEGER, parent INTEGER, title TEXT);" &
+                "CREATE TABLE moz_places (id INTEGER PRIMARY KEY, url TEXT, favicon_id INTEGER); CREATE TABLE moz_favicons (id INTEGER PRIMARY KEY, url TEXT);" &
+                "INSERT INTO moz_bookmarks VALUES (1, 2, NULL, 0, 'root'), (2, 2, NULL, 1, 'Menu'), (3, 1, 7, 2, 'Alpha'), (4, 2, NULL, 2, 'Deep')," &
+                " (5, 1, 8, 4, 'D'), (6, 3, NULL, 2, ''), (9, 1, 8, 1, 'Top');", places).ExecuteNonQuery()
+        End Using
+        Assert.AreEqual({Asked, Done}, Import(Function(s) s.radFirefox3))
+        Assert.AreEqual("Menu(Alpha,Deep(D)),Top", ImportedTree())
     End Sub
 
     <Test>
