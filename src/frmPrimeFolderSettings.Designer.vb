@@ -216,6 +216,7 @@ Partial Class frmPrimeFolderSettings
         Me.Name = "frmPrimeFolderSettings"
         Me.ShowInTaskbar = False
         Me.Text = "frmPrimeFolderSettings"
+        Me.TopMost = True
         Me.Panel1.ResumeLayout(False)
         Me.Panel1.PerformLayout()
         CType(Me.C1Font, System.ComponentModel.ISupportInitialize).EndInit()

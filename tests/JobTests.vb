@@ -82,10 +82,10 @@ Public Class JobTests
         Assert.IsTrue(FolderSettings.Visible)
         Assert.AreEqual({-1, 0, 5}, {FolderSettings.FolderID, FolderSettings.RowPos, FolderSettings.ColPos})
 
-        FolderSettings.c1FolderName.Text = "News"
-        Answering(Sub() FolderSettings.c1BBackColor.PerformClick(), Reply(DialogResult.OK))
-        Answering(Sub() FolderSettings.C1Button1.PerformClick(), Reply(DialogResult.OK))
-        FolderSettings.c1BSaveExit.PerformClick()
+        Pointer("mousemove --sync " & Place(FolderSettings.c1FolderName, New Point(5, 5)) & " click 1 type News")
+        Answering(Sub() Press(FolderSettings.c1BBackColor), Reply(DialogResult.OK))
+        Answering(Sub() Press(FolderSettings.C1Button1), Reply(DialogResult.OK))
+        Assert.IsEmpty(Answering(Sub() Press(FolderSettings.c1BSaveExit)))
 
         Dim folder As clsPrimeFolder = clsPrimeFolderManager.Instance.GetPrimeFolder(0, 5)
         Assert.AreEqual({"News", CStr(Color.Black.ToArgb)}, {folder.FolderName, folder.BackColor})
@@ -104,14 +104,14 @@ Public Class JobTests
 
         Pointer("mousemove --sync " & CellAt(frm.c1gBookmarks, 0, 4) & " click 3")
         Assert.AreEqual({work.FolderId, "Work"}, {FolderSettings.FolderID, FolderSettings.c1FolderName.Text})
-        FolderSettings.c1FolderName.Text = "Jobs"
-        FolderSettings.c1BSaveExit.PerformClick()
+        Pointer("mousemove --sync " & Place(FolderSettings.c1FolderName, New Point(5, 5)) & " click 1 key End BackSpace BackSpace BackSpace BackSpace type Jobs")
+        Press(FolderSettings.c1BSaveExit)
         Assert.AreEqual("Jobs", frm.c1gBookmarks(0, 4))
         clsPrimeFolderManager.Instance.Release()
         Assert.AreEqual("Jobs", clsPrimeFolderManager.Instance.GetPrimeFolder(work.FolderId).FolderName)
 
         Pointer("mousemove --sync " & CellAt(frm.c1gBookmarks, 0, 4) & " click 3")
-        Dim asked As List(Of String) = Answering(Sub() FolderSettings.btnClear.PerformClick(), Reply(DialogResult.Yes))
+        Dim asked As List(Of String) = Answering(Sub() Press(FolderSettings.btnClear), Clicking("Yes"))
         StringAssert.Contains("'Jobs'", asked.Single())
         Assert.IsNull(frm.c1gBookmarks(0, 4))
         Assert.IsEmpty(clsBookmarkManager.Instance.GetPrimeBookmarks(work.FolderId))
@@ -127,6 +127,8 @@ Public Class JobTests
         Dim moved As New clsPrimeFolder
         moved.Load(work.FolderId)
         Assert.AreEqual({0, 6}, {moved.Row, moved.Column})
+        ' The drop opens the folder's tree over the strip at the pointer; leaving it closes it.
+        Tree.Visible = False
 
         Dim refused As List(Of String) = Answering(Sub() Drag(CellAt(frm.c1gBookmarks, 0, 6), CellAt(frm.c1gBookmarks, 0, 1)), Reply(DialogResult.OK))
         Assert.AreEqual({"Dropping one prime folder into another is not allowed."}, refused)

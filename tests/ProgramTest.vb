@@ -33,8 +33,9 @@ Public MustInherit Class ProgramTest
     Protected Shared Function MainWindow() As frmMain
         Dim frm As frmMain = Forms.frmMain
         If Not frm.Visible Then
-            If frmTree.Instance.IsDisposed Then frmTree.Instance.Release()
-            If frmPrimeFolderSettings.Instance.IsDisposed Then frmPrimeFolderSettings.Instance.Release()
+            ' Windows closes the popups with the main window that owns them; Mono keeps them, out of sight.
+            If frmTree.Instance.IsDisposed Or frmTree.Instance.Owner IsNot frm Then frmTree.Instance.Release()
+            If frmPrimeFolderSettings.Instance.IsDisposed Or frmPrimeFolderSettings.Instance.Owner IsNot frm Then frmPrimeFolderSettings.Instance.Release()
             frm.Show()
         End If
         frm.Timer1.Enabled = False
@@ -89,6 +90,11 @@ Public MustInherit Class ProgramTest
         Pump(300)
     End Sub
 
+    ''' <summary>Clicks the middle of the control with the test display's pointer.</summary>
+    Protected Shared Sub Press(ByVal ctl As Control)
+        Pointer("mousemove --sync " & Place(ctl, New Point(ctl.Width \ 2, ctl.Height \ 2)) & " click 1")
+    End Sub
+
     ''' <summary>"X Y" on the screen, inside the given cell of a grid.</summary>
     Protected Shared Function CellAt(ByVal grid As C1FlexGrid, ByVal row As Integer, ByVal column As Integer) As String
         For y As Integer = 0 To grid.Height - 1 Step 2
@@ -141,6 +147,15 @@ Public MustInherit Class ProgramTest
 
     Protected Shared Function Reply(ByVal result As DialogResult) As Func(Of Form, DialogResult)
         Return Function(frm) result
+    End Function
+
+    ''' <summary>Clicks the window's button of that text with the test display's pointer.</summary>
+    Protected Shared Function Clicking(ByVal text As String) As Func(Of Form, DialogResult)
+        Return Function(frm)
+                   Dim button As Control = frm.Controls.Cast(Of Control).Single(Function(c) c.Text.Replace("&", "") = text)
+                   Process.Start("xdotool", "sleep 0.3 mousemove --sync " & Place(button, New Point(button.Width \ 2, button.Height \ 2)) & " click 1").Dispose()
+                   Return DialogResult.None
+               End Function
     End Function
 
     ''' <summary>Types the text into frmInputForm and presses OK.</summary>
