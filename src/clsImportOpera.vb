@@ -113,9 +113,10 @@ Public Class clsImportOpera
             bEndFolder = False
 
             strLine = swFile.ReadLine
-            ' Field lines are read up to the next "#" header. The test uses the untrimmed line, so
-            ' a header must start in column 0, while field lines are trimmed before matching.
-            Do Until strLine.StartsWith("#")
+            ' Field lines are read up to the next "#" header or the end of the file. The test uses
+            ' the untrimmed line, so a header must start in column 0, while field lines are trimmed
+            ' before matching.
+            Do Until strLine Is Nothing OrElse strLine.StartsWith("#")
                 strLine = strLine.Trim
 
                 If strLine.StartsWith("NAME=") Then

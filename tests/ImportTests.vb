@@ -81,7 +81,7 @@ Public Class ImportTests
             "Opera Hotlist version 2.0|Options: encoding = utf8, version=3||#FOLDER|	ID=1|	NAME=Work||" &
             "#URL|	ID=2|	NAME=Alpha|	URL=http://a.example/||#FOLDER|	ID=3|	NAME=Deep||" &
             "#URL|	ID=4|	NAME=D|	URL=http://d.example/||-||#SEPERATOR|	ID=5|	NAME=Line||-||" &
-            "#URL|	ID=6|	NAME=Top|	URL=http://top.example/||#SEPERATOR")
+            "#URL|	ID=6|	NAME=Top|	URL=http://top.example/")
         Assert.AreEqual({Asked, Done}, Import(Function(s) s.radOpera))
         Assert.AreEqual("Work(Alpha,Deep(D)),Top", ImportedTree())
         Assert.AreEqual("D", clsBookmarkManager.Instance.GetBookmarkByUrl("http://d.example/", 0).Title)
