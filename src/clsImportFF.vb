@@ -44,8 +44,10 @@ Public Class clsImportFF
             Me.BookmarkFile = "bookmarks.html"
 
             ' The HTML parser needs its top folder before reading, so CreateFolder runs first. Its
-            ' id, which is -1 when no grid cell is free, becomes the bottom of the parent stack.
-            Me.ReadBookmarks2(Me.CreateFolder)
+            ' id becomes the bottom of the parent stack; it is -1 when no grid cell is free, and
+            ' then nothing is read.
+            Dim intFolder As Integer = Me.CreateFolder
+            If intFolder > -1 Then Me.ReadBookmarks2(intFolder)
 
         ElseIf strVersion = "3.x" Then
             Me.BookmarkFile = "places.sqlite"
@@ -152,10 +154,12 @@ Public Class clsImportFF
             If key IsNot Nothing Then
                 Dim strVersion As String
                 strVersion = key.GetValue("CurrentVersion").ToString
+                key.Close()
 
                 strKey = strKey + "\" + strVersion + "\Main"
 
                 key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strKey)
+                If key IsNot Nothing Then key.Close()
 
                 strPath = Environment.GetEnvironmentVariable("AppData")
                 Dim strProfilePath As String = strPath + strMozillaPath + "profiles.ini"
@@ -395,6 +399,8 @@ Public Class clsImportFF
                 bSuccess = False
             End If
         End Try
+        sqlFFCmd.Dispose()
+        sqlFFConnect.Close()
 
         Return lstBookmarks
 
@@ -439,6 +445,8 @@ Public Class clsImportFF
                     ' Only the top call passes -1, so the import folder is created once, and only
                     ' after the connection has opened.
                     If intNewParent = -1 Then intNewParent = Me.CreateFolder
+                    ' Still -1 when no grid cell is free: nothing is imported.
+                    If intNewParent = -1 Then Exit Sub
 
                     Using reader As SQLite.SQLiteDataReader = sqlFFCmd.ExecuteReader()
                         Do While reader.Read

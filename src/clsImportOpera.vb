@@ -74,8 +74,8 @@ Public Class clsImportOpera
 
     ''' <summary>
     ''' intParent is a stack of local folder ids with intPrime at index 0. A "#FOLDER" record pushes
-    ''' its new folder, and a record followed by a "-" pops once after it is added. Indexes run from
-    ''' 0 to 255.
+    ''' its new folder, and a record followed by "-" lines pops once for each after it is added.
+    ''' Indexes run from 0 to 255.
     ''' </summary>
     Private Sub ReadBookmarks(ByVal intPrime As Integer)
         Dim strLine As String
@@ -88,14 +88,13 @@ Public Class clsImportOpera
 
         Dim nIndex As Integer
         Dim intParent(255) As Integer
-        Dim bEndFolder As Boolean = False
-        Dim bEndAll As Boolean = False
+        Dim nEndFolder As Integer = 0
 
         nIndex = 0
         intParent(nIndex) = intPrime
 
         'Throw away everything before the first #
-        Do While Not strLine.StartsWith("#")
+        Do While strLine IsNot Nothing AndAlso Not strLine.StartsWith("#")
             strLine = swFile.ReadLine
         Loop
 
@@ -110,7 +109,7 @@ Public Class clsImportOpera
 
             strName = ""
             strURL = ""
-            bEndFolder = False
+            nEndFolder = 0
 
             strLine = swFile.ReadLine
             ' Field lines are read up to the next "#" header or the end of the file. The test uses
@@ -125,13 +124,9 @@ Public Class clsImportOpera
                     ' Any trimmed line beginning "URL" is taken, and Substring(4) drops the "URL="
                     ' prefix.
                     strURL = strLine.Substring(4)
-                ElseIf strLine = "-" And bEndFolder = True Then
-                    ' A second "-" before the next header ends the whole import; this record is
-                    ' still added and one level popped first.
-                    bEndAll = True
-                    Exit Do
                 ElseIf strLine = "-" Then
-                    bEndFolder = True
+                    ' Each "-" closes one folder, so folders that end together give one "-" each.
+                    nEndFolder += 1
                 End If
                 strLine = swFile.ReadLine
 
@@ -147,15 +142,13 @@ Public Class clsImportOpera
             End If
 
 
-            If bEndFolder Then
-                ' The pop comes after the add, so a link whose record carries the closing "-"
-                ' still lands inside the folder being closed.
-                nIndex -= 1
-            End If
-
-            If bEndAll Then Exit Do
+            ' The pops come after the add, so a link whose record carries the closing "-"
+            ' still lands inside the folder being closed.
+            nIndex -= nEndFolder
 
         Loop
+
+        swFile.Close()
 
     End Sub
 

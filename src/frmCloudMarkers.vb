@@ -14,6 +14,8 @@ Public Class frmCloudMarkers
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Cursor.Current = Cursors.WaitCursor
+        RemoveHandler myBrowser.DocumentCompleted, AddressOf OnUploadPageLoaded
+        RemoveHandler myBrowser.DocumentCompleted, AddressOf OnDownloadPageLoaded
 
         If radUpload.Checked Then
             Upload()
@@ -63,6 +65,7 @@ Public Class frmCloudMarkers
         If url.Contains("postform.htm") Then
             FillUploadForm(sender)
             SubmitPage(sender)
+            Exit Sub
         Else
             Dim foundStatus As Boolean = False
             Dim elem As HtmlElement
@@ -110,13 +113,13 @@ Public Class frmCloudMarkers
                     End Try
 
 
-                    ' Delete all prime folders
                     Dim pfman As clsPrimeFolderManager = clsPrimeFolderManager.Instance
-                    pfman.DeleteAllFolders()
 
                     If xmlDoc.FirstChild IsNot Nothing AndAlso xmlDoc.FirstChild.Attributes IsNot Nothing AndAlso _
                         xmlDoc.FirstChild.Attributes("version") IsNot Nothing AndAlso _
                         xmlDoc.FirstChild.Attributes("version").Value = "1.0" Then
+                        ' Delete all prime folders
+                        pfman.DeleteAllFolders()
                         Dim bookmarksLoaded As Integer = 0
                         Dim foldersLoaded As Integer = 0
 
@@ -284,6 +287,7 @@ Public Class frmCloudMarkers
         'We store some specific information inside the registry to make it easier for non-technical users.
         skey = Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
         rkey = skey.CreateSubKey("Search-n-Mark")
+        skey.Close()
 
         'Get the stored login information
         'If any part is missing, don't do anything else
@@ -309,9 +313,12 @@ Public Class frmCloudMarkers
         If obj.Document IsNot Nothing Then
             For Each elem In obj.Document.All.GetElementsByName("xmlname")
                 elem.InnerText = String.Format("<snmdata version=""1.0"" username=""{0}"" password=""{2}"" email=""{1}""></snmdata>", _
-                    rkey.GetValue("smUser"), rkey.GetValue("smEmail"), rkey.GetValue("smPass"))
+                    System.Security.SecurityElement.Escape(CStr(rkey.GetValue("smUser"))), _
+                    System.Security.SecurityElement.Escape(CStr(rkey.GetValue("smEmail"))), _
+                    System.Security.SecurityElement.Escape(CStr(rkey.GetValue("smPass"))))
             Next
         End If
+        rkey.Close()
     End Sub
 
     Private Sub SubmitPage(ByRef obj As WebBrowser)

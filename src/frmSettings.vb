@@ -43,6 +43,7 @@ Public Class frmSettings
         nOpacity = CInt(frmMain.Opacity * 100)
         Dim value1 As Integer = CInt(oRegKey.GetValue("Opacity", 100))
         OpacityTrackBar.Value = value1
+        oRegKey.Close()
         oReg.Close()
     End Sub
 
@@ -52,6 +53,7 @@ Public Class frmSettings
         Dim oRegKey As RegistryKey
         oReg = Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
         oRegKey = oReg.CreateSubKey("Search-n-Mark")
+        oReg.Close()
 
         Dim original As Boolean = oRegKey.GetValue("s160Chk") = True
 
@@ -96,6 +98,7 @@ Public Class frmSettings
         oRegKey.SetValue("smEmail", txtEmail.Text)
 
         oRegKey.SetValue("Opacity", OpacityTrackBar.Value)
+        oRegKey.Close()
 
         Me.Close()
     End Sub
@@ -174,7 +177,8 @@ Public Class frmSettings
                 MessageBox.Show("Import complete.", "Search-N-Mark", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
-
+            Cursor.Current = Cursors.Default
+            MessageBox.Show(Me, ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         lblImport.Visible = False

@@ -77,14 +77,21 @@ Public Class ImportTests
 
     <Test>
     Public Sub OperaRecordsNestUntilTheirClosingDash()
-        Put(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Opera", "Opera", "profile", "opera6.adr"),
-            "Opera Hotlist version 2.0|Options: encoding = utf8, version=3||#FOLDER|	ID=1|	NAME=Work||" &
+        Dim adr As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Opera", "Opera", "profile", "opera6.adr")
+        Put(adr, "Opera Hotlist version 2.0|Options: encoding = utf8, version=3||#FOLDER|	ID=1|	NAME=Work||" &
             "#URL|	ID=2|	NAME=Alpha|	URL=http://a.example/||#FOLDER|	ID=3|	NAME=Deep||" &
             "#URL|	ID=4|	NAME=D|	URL=http://d.example/||-||#SEPERATOR|	ID=5|	NAME=Line||-||" &
-            "#URL|	ID=6|	NAME=Top|	URL=http://top.example/")
+            "#URL|	ID=6|	NAME=Top|	URL=http://top.example/||#FOLDER|	ID=7|	NAME=Out||#FOLDER|	ID=8|	NAME=In||" &
+            "#URL|	ID=9|	NAME=I|	URL=http://i.example/||-||-||#URL|	ID=10|	NAME=Last|	URL=http://last.example/")
         Assert.AreEqual({Asked, Done}, Import(Function(s) s.radOpera))
-        Assert.AreEqual("Work(Alpha,Deep(D)),Top", ImportedTree())
+        Assert.AreEqual("Work(Alpha,Deep(D)),Top,Out(In(I)),Last", ImportedTree())
         Assert.AreEqual("D", clsBookmarkManager.Instance.GetBookmarkByUrl("http://d.example/", 0).Title)
+
+        ' Without the file the import fails, and says so instead of completing.
+        File.Delete(adr)
+        Dim said As List(Of String) = Import(Function(s) s.radOpera)
+        Assert.AreEqual(Asked, said.First())
+        StringAssert.Contains("opera6.adr", said.Single(Function(m) m <> Asked))
     End Sub
 
     <Test>

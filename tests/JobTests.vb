@@ -281,7 +281,8 @@ Public Class JobTests
                       Return DialogResult.None
                   End Function)
         Assert.AreEqual(shown, frm.Opacity, 0.01)
-        Assert.AreEqual(50, key.GetValue("Opacity"))
+        ' Read anew: under Mono, closing a key (as the dialog does) drops every open key of its path.
+        Assert.AreEqual(50, ProgramKey().GetValue("Opacity"))
     End Sub
 
     ''' <summary>
@@ -306,6 +307,9 @@ Public Class JobTests
                                                         Dim cloud As frmCloudMarkers = dialog
                                                         cloud.radUpload.Checked = True
                                                         cloud.btnOK.PerformClick()
+                                                        ' The form page is filled and submitted; the dialog waits for the result page.
+                                                        Invoke(cloud, "OnUploadPageLoaded", Field(cloud, "myBrowser"), New WebBrowserDocumentCompletedEventArgs(New Uri("https://www.bookmark-cloud.example/snm-interface/postform.htm")))
+                                                        Assert.IsTrue(cloud.Visible)
                                                         cloud.btnCancel.PerformClick()
                                                         Return DialogResult.None
                                                     End Function))
@@ -318,6 +322,13 @@ Public Class JobTests
 
         Dim other As clsPrimeFolder = UserFolder("Other", 1, 1)
         Bookmark("Gone", "http://gone.example/", other.FolderId)
+        ' A reply that is no download, such as an error page, keeps the folders.
+        Using cloud As New frmCloudMarkers
+            Assert.AreEqual({"Error connecting to the CloudMarkers web site. Do you have an Internet connection?"},
+                            Answering(Sub() Invoke(cloud, "OnDownloadPageLoaded", New DownloadedPage With {.DocumentText = "<html><body>Server Error</body></html>"},
+                                                   New WebBrowserDocumentCompletedEventArgs(New Uri("https://cloud.example/result"))), Reply(DialogResult.OK)))
+        End Using
+        Assert.AreEqual("Gone", clsBookmarkManager.Instance.GetPrimeBookmarks(other.FolderId).Single().Title)
         Using cloud As New frmCloudMarkers
             Dim said As List(Of String) = Answering(Sub() Invoke(cloud, "OnDownloadPageLoaded", New DownloadedPage With {.DocumentText = uploaded},
                                                                  New WebBrowserDocumentCompletedEventArgs(New Uri("https://cloud.example/result"))),

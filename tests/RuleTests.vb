@@ -199,11 +199,14 @@ Public Class RuleTests
             Assert.AreEqual({"Please enter your current password."}, Answering(Sub() settings.C1Button1.PerformClick(), Reply(DialogResult.OK)))
             settings.txtPassShow160.Text = "bad"
             Assert.AreEqual({"Invalid Password"}, Answering(Sub() settings.C1Button1.PerformClick(), Reply(DialogResult.OK)))
+            ' Read anew: under Mono, closing a key (as the dialog does) drops every open key of its path.
+            key = ProgramKey()
             Assert.AreEqual("pw", key.GetValue("s160Pass"))
             settings.txtPassShow160.Text = "pw"
             settings.chkPassword.Checked = False
             settings.C1Button1.PerformClick()
         End Using
+        key = ProgramKey()
         Assert.AreEqual({"False", ""}, {key.GetValue("s160Chk"), key.GetValue("s160Pass")})
     End Sub
 
