@@ -275,56 +275,58 @@ Public Class clsBookmark
         _scCmd.Parameters.AddWithValue("@id", _id)
 
         _scConn.Open()
+        Try
+            Dim _sdrReader As SQLiteDataReader = _scCmd.ExecuteReader
 
-        Dim _sdrReader As SQLiteDataReader = _scCmd.ExecuteReader
-
-        If _sdrReader.Read Then
-            ' Nullable columns are skipped when NULL, so those fields keep whatever value they
-            ' already had.
-            If (_sdrReader.Item("FavURL") Is DBNull.Value) = False Then
-                m_strFavURL = _sdrReader.Item("FavURL").ToString()
-            End If
-            m_intId = Integer.Parse(_sdrReader.Item("Id"))
-            m_intParentId = Integer.Parse(_sdrReader.Item("ParentID"))
-            If (_sdrReader.Item("TagID") Is DBNull.Value) = False Then
-                m_intTagId = Integer.Parse(_sdrReader.Item("TagID"))
-            End If
-            If (_sdrReader.Item("Locked") Is DBNull.Value) = False Then
-                ' Only the value 1 means locked; any other non-null value unlocks.
-                If _sdrReader.Item("Locked") = 1 Then
-                    m_bLocked = True
-                Else
-                    m_bLocked = False
+            If _sdrReader.Read Then
+                ' Nullable columns are skipped when NULL, so those fields keep whatever value they
+                ' already had.
+                If (_sdrReader.Item("FavURL") Is DBNull.Value) = False Then
+                    m_strFavURL = _sdrReader.Item("FavURL").ToString()
                 End If
-            End If
-            If (_sdrReader.Item("UserOrder") Is DBNull.Value) = False Then
-                m_intSortOrder = Integer.Parse(_sdrReader.Item("UserOrder"))
-            End If
-            m_strTitle = _sdrReader.Item("Title").ToString()
-            m_strUrl = _sdrReader.Item("URL").ToString()
-            m_intPrimeId = Integer.Parse(_sdrReader.Item("PrimeId"))
-            m_enumType = Integer.Parse(_sdrReader.Item("Type"))
-
-            If (_sdrReader.Item("FavIcon") Is DBNull.Value) = False Then
-                ' Called with a Nothing buffer, GetBytes returns the blob's length without copying
-                ' any data.
-                Dim _lngBufferPtr As Long = _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, Nothing, 0, 0)
-
-                If _lngBufferPtr > 0 Then
-                    Dim _arData(_lngBufferPtr) As Byte
-                    Dim _ms As System.IO.MemoryStream = New System.IO.MemoryStream
-
-                    _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, _arData, 0, _arData.Length)
-                    _ms.Write(_arData, 0, _arData.Length)
-                    ' The stream is decoded with validation on; the image is stored as returned.
-                    m_icoFavIcon = Image.FromStream(_ms, True)
+                m_intId = Integer.Parse(_sdrReader.Item("Id"))
+                m_intParentId = Integer.Parse(_sdrReader.Item("ParentID"))
+                If (_sdrReader.Item("TagID") Is DBNull.Value) = False Then
+                    m_intTagId = Integer.Parse(_sdrReader.Item("TagID"))
                 End If
-            End If
-        Else
-            Throw New System.Data.DataException("Invalid Bookmark Id Requested. (Bookmard Id Not Found.)")
-        End If
+                If (_sdrReader.Item("Locked") Is DBNull.Value) = False Then
+                    ' Only the value 1 means locked; any other non-null value unlocks.
+                    If _sdrReader.Item("Locked") = 1 Then
+                        m_bLocked = True
+                    Else
+                        m_bLocked = False
+                    End If
+                End If
+                If (_sdrReader.Item("UserOrder") Is DBNull.Value) = False Then
+                    m_intSortOrder = Integer.Parse(_sdrReader.Item("UserOrder"))
+                End If
+                m_strTitle = _sdrReader.Item("Title").ToString()
+                m_strUrl = _sdrReader.Item("URL").ToString()
+                m_intPrimeId = Integer.Parse(_sdrReader.Item("PrimeId"))
+                m_enumType = Integer.Parse(_sdrReader.Item("Type"))
 
-        _scConn.Close()
+                If (_sdrReader.Item("FavIcon") Is DBNull.Value) = False Then
+                    ' Called with a Nothing buffer, GetBytes returns the blob's length without copying
+                    ' any data.
+                    Dim _lngBufferPtr As Long = _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, Nothing, 0, 0)
+
+                    If _lngBufferPtr > 0 Then
+                        Dim _arData(_lngBufferPtr - 1) As Byte
+                        Dim _ms As System.IO.MemoryStream = New System.IO.MemoryStream
+
+                        _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, _arData, 0, _arData.Length)
+                        _ms.Write(_arData, 0, _arData.Length)
+                        _ms.Position = 0
+                        ' The stream is decoded with validation on; the image is stored as returned.
+                        m_icoFavIcon = Image.FromStream(_ms, True)
+                    End If
+                End If
+            Else
+                Throw New System.Data.DataException("Invalid Bookmark Id Requested. (Bookmard Id Not Found.)")
+            End If
+        Finally
+            _scConn.Close()
+        End Try
     End Sub
 
     Public Sub Save(Optional ByVal bForceInsert As Boolean = False)
@@ -371,8 +373,9 @@ Public Class clsBookmark
         If Me.Icon IsNot Nothing Then
             Dim _ms As New System.IO.MemoryStream
             ' The image is saved in its own RawFormat, so the blob keeps the format the image was
-            ' loaded or created in.
-            Icon.Save(_ms, Icon.RawFormat)
+            ' loaded or created in; a format with no encoder (an .ico, an image built in memory) is
+            ' saved as PNG.
+            Icon.Save(_ms, If(Imaging.ImageCodecInfo.GetImageEncoders().Any(Function(c) c.FormatID = Icon.RawFormat.Guid), Icon.RawFormat, Imaging.ImageFormat.Png))
             _scpIcon = New SQLiteParameter("@icon")
             _scpIcon.Value = _ms.ToArray
             _dctSaveAry.Add("FavIcon", "@icon")
@@ -419,12 +422,15 @@ Public Class clsBookmark
         End If
 
         _scCmd.CommandText = _ssSQL
-        _scCmd.ExecuteNonQuery()
-        _scConn.Close()
+        Try
+            _scCmd.ExecuteNonQuery()
 
-        ' Runs after the connection is closed and only for a first insert, so the object then
-        ' carries the id it is stored under.
-        If Me.Id = -1 Then m_intId = GetNewID()
+            ' Runs on the connection that made the insert, before it is closed, and only for a first
+            ' insert, so the object then carries the id it is stored under.
+            If Me.Id = -1 Then m_intId = GetNewID(_scConn)
+        Finally
+            _scConn.Close()
+        End Try
     End Sub
 
     Public Function GetAsXml() As String
@@ -458,17 +464,18 @@ Public Class clsBookmark
     End Function
 
     ''' <summary>
-    ''' Title and Url use String.CompareTo, which compares using the current culture; SortOrder
-    ''' compares numerically, so an order of 2 sorts before 10.
+    ''' Title and Url use String.Compare, which compares using the current culture and puts a
+    ''' missing value (a folder's Url) first; SortOrder compares numerically, so an order of 2 sorts
+    ''' before 10.
     ''' </summary>
     Public Function CompareTo(ByVal p2 As clsBookmark, ByVal comparisonMethod As BookmarkComparer.ComparisonType) As Integer
         Select Case comparisonMethod
             Case BookmarkComparer.ComparisonType.SortOrder
                 Return Me.SortOrder.CompareTo(p2.SortOrder)
             Case BookmarkComparer.ComparisonType.Title
-                Return Me.Title.CompareTo(p2.Title)
+                Return String.Compare(Me.Title, p2.Title)
             Case BookmarkComparer.ComparisonType.Url
-                Return Me.Url.CompareTo(p2.Url)
+                Return String.Compare(Me.Url, p2.Url)
         End Select
     End Function
 End Class

@@ -226,14 +226,17 @@ Public Class clsPrimeFolder
         objFolderCommand.Parameters.AddWithValue("@FolderName", If(FolderName, String.Empty))
 
         objFolderConnection.Open()
-        objFolderCommand.ExecuteNonQuery()
-        objFolderConnection.Close()
+        Try
+            objFolderCommand.ExecuteNonQuery()
 
-        ' Only a folder that started at -1 gets its id refreshed, by GetNewID after the command
-        ' has run and the connection is closed.
-        If FolderId = -1 Then
-            m_intFolderId = GetNewID()
-        End If
+            ' Only a folder that started at -1 gets its id refreshed, by GetNewID after the command
+            ' has run, on the same connection before it is closed.
+            If FolderId = -1 Then
+                m_intFolderId = GetNewID(objFolderConnection)
+            End If
+        Finally
+            objFolderConnection.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -259,6 +262,7 @@ Public Class clsPrimeFolder
         ' ExecuteNonQuery returns the number of rows deleted, which the check below compares
         ' against one.
         intNumRows = objFolderCommand.ExecuteNonQuery()
+        objFolderConnection.Close()
 
         ' Zero matches throw, and so do two or more. In the second case the rows have already been
         ' deleted when the exception is raised.

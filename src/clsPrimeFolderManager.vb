@@ -26,12 +26,16 @@ Public Class clsPrimeFolderManager
         cnnFolders.Open()
         rsFolders = cmdFolders.ExecuteReader
 
-        While rsFolders.Read()
-            ' Only ids are read here; the Nothing placeholder marks the folder as known but not
-            ' yet loaded.
-            dictFolders.Add(Integer.Parse(rsFolders.Item("FolderID")), Nothing)
-        End While
-        cnnFolders.Close()
+        Try
+            While rsFolders.Read()
+                ' Only ids are read here; the Nothing placeholder marks the folder as known but not
+                ' yet loaded.
+                dictFolders.Add(Integer.Parse(rsFolders.Item("FolderID")), Nothing)
+            End While
+        Finally
+            rsFolders.Close()
+            cnnFolders.Close()
+        End Try
     End Sub
 
     Public Shared ReadOnly Property Instance()
@@ -172,11 +176,11 @@ Public Class clsPrimeFolderManager
         Dim nKey As Integer
         Dim fold As clsPrimeFolder = Nothing
 
-        ' When several folders share a row and column, the last one enumerated wins; if none
-        ' matches, the folder is loaded from the database by position and cached under the
-        ' FolderId it receives.
+        ' When several loaded folders share a row and column, the last one enumerated wins; if none
+        ' matches, placeholders included, the folder is loaded from the database by position and
+        ' cached under the FolderId it receives.
         For Each nKey In dictFolders.Keys
-            If dictFolders.Item(nKey).Row = _row And dictFolders.Item(nKey).Column = _column Then
+            If dictFolders.Item(nKey) IsNot Nothing AndAlso (dictFolders.Item(nKey).Row = _row And dictFolders.Item(nKey).Column = _column) Then
                 fold = dictFolders.Item(nKey)
             End If
         Next
@@ -197,7 +201,7 @@ Public Class clsPrimeFolderManager
         ' This only searches folders already in the cache and never loads from the database,
         ' returning Nothing when no name matches exactly.
         For Each nKey In dictFolders.Keys
-            If dictFolders.Item(nKey).FolderName = _name Then
+            If dictFolders.Item(nKey) IsNot Nothing AndAlso dictFolders.Item(nKey).FolderName = _name Then
                 fold = dictFolders.Item(nKey)
             End If
         Next
@@ -252,31 +256,36 @@ Public Class clsPrimeFolderManager
         Dim strCurrVal As String
         Dim bmk As clsBookmarkManager
 
-        strCurrVal = skey.GetValue("smPass")
-        If String.IsNullOrEmpty(strCurrVal) Then
-            MessageBox.Show("Please enter your search-n-mark.com login information.",
-                            "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return ""
-        End If
-        strCurrVal = skey.GetValue("smUser")
-        If String.IsNullOrEmpty(strCurrVal) Then
-            MessageBox.Show("Please enter your search-n-mark.com login information.",
-                            "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return ""
-        End If
-        strCurrVal = skey.GetValue("smEmail")
-        If String.IsNullOrEmpty(strCurrVal) Then
-            MessageBox.Show("Please enter your search-n-mark.com login information.",
-                            "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return ""
-        End If
+        Try
+            strCurrVal = skey.GetValue("smPass")
+            If String.IsNullOrEmpty(strCurrVal) Then
+                MessageBox.Show("Please enter your search-n-mark.com login information.",
+                                "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return ""
+            End If
+            strCurrVal = skey.GetValue("smUser")
+            If String.IsNullOrEmpty(strCurrVal) Then
+                MessageBox.Show("Please enter your search-n-mark.com login information.",
+                                "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return ""
+            End If
+            strCurrVal = skey.GetValue("smEmail")
+            If String.IsNullOrEmpty(strCurrVal) Then
+                MessageBox.Show("Please enter your search-n-mark.com login information.",
+                                "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return ""
+            End If
 
-        ' The placeholders follow argument order, so {0} is the user, {1} the password and {2} the
-        ' email; Escape keeps quotes or ampersands in these values from breaking the attributes.
-        strXml = String.Format("<snmdata version=""1.0"" username=""{0}"" email=""{2}"" password=""{1}"">",
-                               System.Security.SecurityElement.Escape(CStr(skey.GetValue("smUser"))),
-                               System.Security.SecurityElement.Escape(CStr(skey.GetValue("smPass"))),
-                               System.Security.SecurityElement.Escape(CStr(skey.GetValue("smEmail"))))
+            ' The placeholders follow argument order, so {0} is the user, {1} the password and {2} the
+            ' email; Escape keeps quotes or ampersands in these values from breaking the attributes.
+            strXml = String.Format("<snmdata version=""1.0"" username=""{0}"" email=""{2}"" password=""{1}"">",
+                                   System.Security.SecurityElement.Escape(CStr(skey.GetValue("smUser"))),
+                                   System.Security.SecurityElement.Escape(CStr(skey.GetValue("smPass"))),
+                                   System.Security.SecurityElement.Escape(CStr(skey.GetValue("smEmail"))))
+        Finally
+            skey.Close()
+            regKey.Close()
+        End Try
         strEndXml = "</snmdata>"
         lstFolders = GetAllFolders()
         bmk = clsBookmarkManager.Instance

@@ -22,20 +22,19 @@ Friend Module modMain
 
     ''' <summary>
     ''' SQLite's last_insert_rowid() reports the rowid of the most recent insert made on the
-    ''' connection that runs it; it returns 0 if there was none. ConnString turns on pooling.
+    ''' connection that runs it; it returns 0 if there was none. ConnString turns on pooling, so a
+    ''' newly opened connection may be another one: the caller passes the open connection of its
+    ''' insert.
     ''' </summary>
-    Public Function GetNewID() As Integer
+    Public Function GetNewID(ByVal Conn As SQLiteConnection) As Integer
         Dim strSQL As String = "SELECT last_insert_rowid();"
-        Using Conn As New SQLiteConnection(ConnString)
-            Dim objCmd As New SQLiteCommand(strSQL, Conn)
-            Conn.Open()
-            Using Rs As SQLiteDataReader = objCmd.ExecuteReader()
-                If Rs.Read = True Then
-                    Return Integer.Parse(Rs(0).ToString.Trim)
-                Else
-                    Return 0
-                End If
-            End Using
+        Dim objCmd As New SQLiteCommand(strSQL, Conn)
+        Using Rs As SQLiteDataReader = objCmd.ExecuteReader()
+            If Rs.Read = True Then
+                Return Integer.Parse(Rs(0).ToString.Trim)
+            Else
+                Return 0
+            End If
         End Using
     End Function
 
@@ -147,10 +146,11 @@ Friend Module modMain
         If line.IndexOf(ControlChars.Lf) <= 0 Then
             line = line & ControlChars.Lf
         End If
-        ' Records only commas that sit between a closing and an opening quote (","), so commas
-        ' inside quoted fields do not split them.
+        ' Records only commas that sit between a closing and an opening quote (","), or that open
+        ' the line before a quote (an empty first field), so commas inside quoted fields do not
+        ' split them.
         Do While line.Chars(index) <> ControlChars.Lf
-            If ((line.Chars(index) = ChrW(44)) AndAlso (line.Chars((index - 1)) = ChrW(34))) AndAlso (line.Chars((index + 1)) = ChrW(34)) Then
+            If ((line.Chars(index) = ChrW(44)) AndAlso (index = 0 OrElse line.Chars((index - 1)) = ChrW(34))) AndAlso (line.Chars((index + 1)) = ChrW(34)) Then
                 chArray.Add(index)
             End If
             index += 1

@@ -15,13 +15,8 @@ Public MustInherit Class ProgramTest
     Private Shared ReadOnly Forms As Object = GetType(frmMain).Assembly.GetType("CalsaVel.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
     Private Const Hidden As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
-    ''' <summary>
-    ''' A fresh pool too: a test of a failing Load leaves its connection open, and one that the
-    ''' pool took back would hand GetNewID the wrong connection's last insert.
-    ''' </summary>
     <SetUp>
     Public Sub NewDatabase()
-        System.Data.SQLite.SQLiteConnection.ClearAllPools()
         RunSQL("DROP TABLE IF EXISTS Bookmarks; DROP TABLE IF EXISTS PrimeFolders;")
         CreateDatabase()
         clsPrimeFolderManager.Instance.Release()

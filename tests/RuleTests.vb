@@ -14,6 +14,11 @@ Public Class RuleTests
 
     <Test>
     Public Sub BookmarkSaveStoresOnlyValidChangedRecords()
+        ' Two connections open at once leave two in the pool, which holds them until the next collection.
+        GC.Collect()
+        Using first As New System.Data.SQLite.SQLiteConnection(ConnString), second As New System.Data.SQLite.SQLiteConnection(ConnString)
+            first.Open() : second.Open()
+        End Using
         Dim bm As New clsBookmark With {.Url = "http://a.example/", .PrimeFolderId = 3}
         bm.Save()
         Assert.AreEqual(-1, bm.Id)
@@ -37,6 +42,13 @@ Public Class RuleTests
         Assert.AreEqual("B", Bookmarks.GetBookmark(bm.Id).Title)
         stored.Save(True)
         Assert.AreEqual({"B", "B"}, Bookmarks.GetPrimeBookmarks(3).Select(Function(b) b.Title).ToArray())
+
+        Dim favicon As New IO.MemoryStream
+        SystemIcons.Application.Save(favicon)
+        favicon.Position = 0
+        Dim pictured As New clsBookmark With {.Title = "Pictured", .Type = clsBookmark.BookmarkTypes.Bookmark, .Icon = Image.FromStream(favicon)}
+        pictured.Save()
+        Assert.AreEqual(pictured.Icon.Size, Bookmarks.GetBookmark(pictured.Id).Icon.Size)
 
         Assert.Throws(Of System.Data.DataException)(Sub() Call New clsBookmark().Load(999))
         Assert.Throws(Of System.Data.DataException)(Sub() Call New clsBookmark().Load(-1))
@@ -76,6 +88,12 @@ Public Class RuleTests
         Call New clsPrimeFolder().Delete(2, 5)
         Assert.Throws(Of System.Data.DataException)(Sub() Call New clsPrimeFolder().Load(folder.FolderId))
         Assert.Throws(Of System.Data.DataException)(Sub() Call New clsPrimeFolder().Delete(2, 5))
+
+        ' A fresh manager holds each folder as an unloaded placeholder until it is asked for.
+        clsPrimeFolderManager.Instance.Release()
+        Dim readLater As clsPrimeFolder = clsPrimeFolderManager.Instance.GetPrimeFolder(0, 1)
+        Assert.AreEqual("Read Later", readLater.FolderName)
+        Assert.AreSame(readLater, clsPrimeFolderManager.Instance.GetPrimeFolder("Read Later"))
     End Sub
 
     <Test>
@@ -127,6 +145,7 @@ Public Class RuleTests
     Public Sub CsvFieldsKeepQuotedCommas()
         Assert.AreEqual({"http://a.example/", "Opera - [News, today]"}, DecodeCSV("""http://a.example/"",""Opera - [News, today]"""))
         Assert.AreEqual({"one"}, DecodeCSV("""one"""))
+        Assert.AreEqual({"", "b", "c"}, DecodeCSV(",""b"",""c"""))
     End Sub
 
     <Test>
@@ -154,6 +173,9 @@ Public Class RuleTests
             Invoke(Tree, "OrderBookmarks", nodes)
             Assert.AreEqual(orders(1), nodes.Cast(Of TreeNode).Select(Function(n) CInt(n.Tag.SortOrder)).ToArray())
         Next
+        Dim byUrl As New List(Of clsBookmark) From {New clsBookmark With {.Title = "Folder"}, New clsBookmark With {.Url = "http://b.example/"}}
+        byUrl.Sort(New BookmarkComparer With {.ComparisonMethod = BookmarkComparer.ComparisonType.Url})
+        Assert.AreEqual("Folder", byUrl(0).Title)
     End Sub
 
     <Test>
