@@ -275,58 +275,58 @@ Public Class clsBookmark
         _scCmd.Parameters.AddWithValue("@id", _id)
 
         _scConn.Open()
-        Try
-            Dim _sdrReader As SQLiteDataReader = _scCmd.ExecuteReader
 
-            If _sdrReader.Read Then
-                ' Nullable columns are skipped when NULL, so those fields keep whatever value they
-                ' already had.
-                If (_sdrReader.Item("FavURL") Is DBNull.Value) = False Then
-                    m_strFavURL = _sdrReader.Item("FavURL").ToString()
-                End If
-                m_intId = Integer.Parse(_sdrReader.Item("Id"))
-                m_intParentId = Integer.Parse(_sdrReader.Item("ParentID"))
-                If (_sdrReader.Item("TagID") Is DBNull.Value) = False Then
-                    m_intTagId = Integer.Parse(_sdrReader.Item("TagID"))
-                End If
-                If (_sdrReader.Item("Locked") Is DBNull.Value) = False Then
-                    ' Only the value 1 means locked; any other non-null value unlocks.
-                    If _sdrReader.Item("Locked") = 1 Then
-                        m_bLocked = True
-                    Else
-                        m_bLocked = False
-                    End If
-                End If
-                If (_sdrReader.Item("UserOrder") Is DBNull.Value) = False Then
-                    m_intSortOrder = Integer.Parse(_sdrReader.Item("UserOrder"))
-                End If
-                m_strTitle = _sdrReader.Item("Title").ToString()
-                m_strUrl = _sdrReader.Item("URL").ToString()
-                m_intPrimeId = Integer.Parse(_sdrReader.Item("PrimeId"))
-                m_enumType = Integer.Parse(_sdrReader.Item("Type"))
+        Dim _sdrReader As SQLiteDataReader = _scCmd.ExecuteReader
 
-                If (_sdrReader.Item("FavIcon") Is DBNull.Value) = False Then
-                    ' Called with a Nothing buffer, GetBytes returns the blob's length without copying
-                    ' any data.
-                    Dim _lngBufferPtr As Long = _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, Nothing, 0, 0)
-
-                    If _lngBufferPtr > 0 Then
-                        Dim _arData(_lngBufferPtr - 1) As Byte
-                        Dim _ms As System.IO.MemoryStream = New System.IO.MemoryStream
-
-                        _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, _arData, 0, _arData.Length)
-                        _ms.Write(_arData, 0, _arData.Length)
-                        _ms.Position = 0
-                        ' The stream is decoded with validation on; the image is stored as returned.
-                        m_icoFavIcon = Image.FromStream(_ms, True)
-                    End If
-                End If
-            Else
-                Throw New System.Data.DataException("Invalid Bookmark Id Requested. (Bookmard Id Not Found.)")
+        If _sdrReader.Read Then
+            ' Nullable columns are skipped when NULL, so those fields keep whatever value they
+            ' already had.
+            If (_sdrReader.Item("FavURL") Is DBNull.Value) = False Then
+                m_strFavURL = _sdrReader.Item("FavURL").ToString()
             End If
-        Finally
+            m_intId = Integer.Parse(_sdrReader.Item("Id"))
+            m_intParentId = Integer.Parse(_sdrReader.Item("ParentID"))
+            If (_sdrReader.Item("TagID") Is DBNull.Value) = False Then
+                m_intTagId = Integer.Parse(_sdrReader.Item("TagID"))
+            End If
+            If (_sdrReader.Item("Locked") Is DBNull.Value) = False Then
+                ' Only the value 1 means locked; any other non-null value unlocks.
+                If _sdrReader.Item("Locked") = 1 Then
+                    m_bLocked = True
+                Else
+                    m_bLocked = False
+                End If
+            End If
+            If (_sdrReader.Item("UserOrder") Is DBNull.Value) = False Then
+                m_intSortOrder = Integer.Parse(_sdrReader.Item("UserOrder"))
+            End If
+            m_strTitle = _sdrReader.Item("Title").ToString()
+            m_strUrl = _sdrReader.Item("URL").ToString()
+            m_intPrimeId = Integer.Parse(_sdrReader.Item("PrimeId"))
+            m_enumType = Integer.Parse(_sdrReader.Item("Type"))
+
+            If (_sdrReader.Item("FavIcon") Is DBNull.Value) = False Then
+                ' Called with a Nothing buffer, GetBytes returns the blob's length without copying
+                ' any data.
+                Dim _lngBufferPtr As Long = _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, Nothing, 0, 0)
+
+                If _lngBufferPtr > 0 Then
+                    Dim _arData(_lngBufferPtr - 1) As Byte
+                    Dim _ms As System.IO.MemoryStream = New System.IO.MemoryStream
+
+                    _sdrReader.GetBytes(_sdrReader.GetOrdinal("FavIcon"), 0, _arData, 0, _arData.Length)
+                    _ms.Write(_arData, 0, _arData.Length)
+                    _ms.Position = 0
+                    ' The stream is decoded with validation on; the image is stored as returned.
+                    m_icoFavIcon = Image.FromStream(_ms, True)
+                End If
+            End If
+        Else
             _scConn.Close()
-        End Try
+            Throw New System.Data.DataException("Invalid Bookmark Id Requested. (Bookmard Id Not Found.)")
+        End If
+
+        _scConn.Close()
     End Sub
 
     Public Sub Save(Optional ByVal bForceInsert As Boolean = False)

@@ -106,8 +106,8 @@ Public Class clsBookmarkManager
 
     ''' <summary>
     ''' Runs a query that selects ids, with @value bound to nValue where it uses one, and loads a
-    ''' bookmark for each id. The query's connection is closed before the loads, so the pool never
-    ''' holds more than one connection and GetNewID reads the insert of the connection that made it.
+    ''' bookmark for each id. The query's connection is closed before the loads, each of which opens
+    ''' its own.
     ''' </summary>
     Private Function LoadBookmarks(ByVal strSQL As String, ByVal nValue As Integer) As List(Of clsBookmark)
         Dim lstIds As New List(Of Integer)

@@ -253,39 +253,36 @@ Public Class clsPrimeFolderManager
         ' value yields Nothing, and IsNullOrEmpty treats that the same as an empty string.
         Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
         Dim skey As RegistryKey = regKey.CreateSubKey("Search-n-Mark")
+        regKey.Close()
         Dim strCurrVal As String
         Dim bmk As clsBookmarkManager
 
-        Try
-            strCurrVal = skey.GetValue("smPass")
-            If String.IsNullOrEmpty(strCurrVal) Then
-                MessageBox.Show("Please enter your search-n-mark.com login information.",
-                                "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return ""
-            End If
-            strCurrVal = skey.GetValue("smUser")
-            If String.IsNullOrEmpty(strCurrVal) Then
-                MessageBox.Show("Please enter your search-n-mark.com login information.",
-                                "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return ""
-            End If
-            strCurrVal = skey.GetValue("smEmail")
-            If String.IsNullOrEmpty(strCurrVal) Then
-                MessageBox.Show("Please enter your search-n-mark.com login information.",
-                                "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return ""
-            End If
+        strCurrVal = skey.GetValue("smPass")
+        If String.IsNullOrEmpty(strCurrVal) Then
+            MessageBox.Show("Please enter your search-n-mark.com login information.",
+                            "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return ""
+        End If
+        strCurrVal = skey.GetValue("smUser")
+        If String.IsNullOrEmpty(strCurrVal) Then
+            MessageBox.Show("Please enter your search-n-mark.com login information.",
+                            "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return ""
+        End If
+        strCurrVal = skey.GetValue("smEmail")
+        If String.IsNullOrEmpty(strCurrVal) Then
+            MessageBox.Show("Please enter your search-n-mark.com login information.",
+                            "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return ""
+        End If
 
-            ' The placeholders follow argument order, so {0} is the user, {1} the password and {2} the
-            ' email; Escape keeps quotes or ampersands in these values from breaking the attributes.
-            strXml = String.Format("<snmdata version=""1.0"" username=""{0}"" email=""{2}"" password=""{1}"">",
-                                   System.Security.SecurityElement.Escape(CStr(skey.GetValue("smUser"))),
-                                   System.Security.SecurityElement.Escape(CStr(skey.GetValue("smPass"))),
-                                   System.Security.SecurityElement.Escape(CStr(skey.GetValue("smEmail"))))
-        Finally
-            skey.Close()
-            regKey.Close()
-        End Try
+        ' The placeholders follow argument order, so {0} is the user, {1} the password and {2} the
+        ' email; Escape keeps quotes or ampersands in these values from breaking the attributes.
+        strXml = String.Format("<snmdata version=""1.0"" username=""{0}"" email=""{2}"" password=""{1}"">",
+                               System.Security.SecurityElement.Escape(CStr(skey.GetValue("smUser"))),
+                               System.Security.SecurityElement.Escape(CStr(skey.GetValue("smPass"))),
+                               System.Security.SecurityElement.Escape(CStr(skey.GetValue("smEmail"))))
+        skey.Close()
         strEndXml = "</snmdata>"
         lstFolders = GetAllFolders()
         bmk = clsBookmarkManager.Instance
