@@ -26,12 +26,16 @@ Public Class clsPrimeFolderManager
         cnnFolders.Open()
         rsFolders = cmdFolders.ExecuteReader
 
-        While rsFolders.Read()
-            ' Only ids are read here; the Nothing placeholder marks the folder as known but not
-            ' yet loaded.
-            dictFolders.Add(Integer.Parse(rsFolders.Item("FolderID")), Nothing)
-        End While
-        cnnFolders.Close()
+        Try
+            While rsFolders.Read()
+                ' Only ids are read here; the Nothing placeholder marks the folder as known but not
+                ' yet loaded.
+                dictFolders.Add(Integer.Parse(rsFolders.Item("FolderID")), Nothing)
+            End While
+        Finally
+            rsFolders.Close()
+            cnnFolders.Close()
+        End Try
     End Sub
 
     Public Shared ReadOnly Property Instance()
@@ -172,11 +176,11 @@ Public Class clsPrimeFolderManager
         Dim nKey As Integer
         Dim fold As clsPrimeFolder = Nothing
 
-        ' When several folders share a row and column, the last one enumerated wins; if none
-        ' matches, the folder is loaded from the database by position and cached under the
-        ' FolderId it receives.
+        ' When several loaded folders share a row and column, the last one enumerated wins; if none
+        ' matches, placeholders included, the folder is loaded from the database by position and
+        ' cached under the FolderId it receives.
         For Each nKey In dictFolders.Keys
-            If dictFolders.Item(nKey).Row = _row And dictFolders.Item(nKey).Column = _column Then
+            If dictFolders.Item(nKey) IsNot Nothing AndAlso (dictFolders.Item(nKey).Row = _row And dictFolders.Item(nKey).Column = _column) Then
                 fold = dictFolders.Item(nKey)
             End If
         Next
@@ -197,7 +201,7 @@ Public Class clsPrimeFolderManager
         ' This only searches folders already in the cache and never loads from the database,
         ' returning Nothing when no name matches exactly.
         For Each nKey In dictFolders.Keys
-            If dictFolders.Item(nKey).FolderName = _name Then
+            If dictFolders.Item(nKey) IsNot Nothing AndAlso dictFolders.Item(nKey).FolderName = _name Then
                 fold = dictFolders.Item(nKey)
             End If
         Next
@@ -249,6 +253,7 @@ Public Class clsPrimeFolderManager
         ' value yields Nothing, and IsNullOrEmpty treats that the same as an empty string.
         Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
         Dim skey As RegistryKey = regKey.CreateSubKey("Search-n-Mark")
+        regKey.Close()
         Dim strCurrVal As String
         Dim bmk As clsBookmarkManager
 
@@ -277,6 +282,7 @@ Public Class clsPrimeFolderManager
                                System.Security.SecurityElement.Escape(CStr(skey.GetValue("smUser"))),
                                System.Security.SecurityElement.Escape(CStr(skey.GetValue("smPass"))),
                                System.Security.SecurityElement.Escape(CStr(skey.GetValue("smEmail"))))
+        skey.Close()
         strEndXml = "</snmdata>"
         lstFolders = GetAllFolders()
         bmk = clsBookmarkManager.Instance
