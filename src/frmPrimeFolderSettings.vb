@@ -136,8 +136,9 @@ Public Class frmPrimeFolderSettings
     End Sub
 
     Public Sub Clear()
-        ' Restores the same defaults as the field initialisers; the pending URL list is left as it
-        ' is.
+        ' Restores the same defaults as the field initialisers and empties the pending URL list, so
+        ' the links of a pop-up that was left unsaved are not filed again, or added twice.
+        dictPendingUrls.Clear()
         RowPos = -1
         ColPos = -1
         FolderID = -1
@@ -364,10 +365,16 @@ Public Class frmPrimeFolderSettings
                 row = frmMain.c1gStage.Rows.Count
                 iRed = CInt(CDbl(row.ToString) - 1)
                 For i = 0 To iRed
-                    ' Looks for the URL in column 2 and the title in column 1 from row i on; a row
-                    ' is cleared only when both searches land on it.
+                    ' Looks for the URL in column 2 and the title in column 1 from row i on, or in
+                    ' columns 5 and 4 when neither is staged; a row is cleared only when both
+                    ' searches land on it, and the search ends when either finds nothing.
                     iFind = frmMain.c1gStage.FindRow(iName, i, 2, True, True, False)
                     iRow2 = frmMain.c1gStage.FindRow(dictPendingUrls(iName), i, 1, True, True, False)
+                    If iFind = -1 And iRow2 = -1 Then
+                        iFind = frmMain.c1gStage.FindRow(iName, i, 5, True, True, False)
+                        iRow2 = frmMain.c1gStage.FindRow(dictPendingUrls(iName), i, 4, True, True, False)
+                    End If
+                    If iFind = -1 Or iRow2 = -1 Then Exit For
                     'Remove folder entry and note the column position since the position could be different
                     If iRow2 = iFind Then
                         ' Checks the left half (title in 1, URL in 2) first, then the right half
@@ -424,8 +431,8 @@ Public Class frmPrimeFolderSettings
     End Sub
 
     ''' <summary>
-    ''' Pending links keyed by URL, filled by AddPendingURL and drained by Save &amp; Exit; Clear
-    ''' and Cancel leave it untouched.
+    ''' Pending links keyed by URL, filled by AddPendingURL and drained by Save &amp; Exit and by
+    ''' Clear; Cancel leaves it untouched.
     ''' </summary>
     Dim dictPendingUrls As New System.Collections.Generic.Dictionary(Of String, String)
 

@@ -108,11 +108,22 @@ Public Class DragTests
         Assert.AreEqual({"Alpha", "Gamma"}, Titles(news.FolderId))
         Assert.AreEqual({Nothing, Nothing, "Beta", Nothing}, {frm.c1gStage(0, 1), frm.c1gStage(0, 2), frm.c1gStage(1, 1), frm.c1gStage(2, 1)})
 
+        ' Cancelled once, then dropped again.
+        Drag(CellAt(frm.c1gStage, 1, 1), CellAt(frm.c1gBookmarks, 1, 6))
+        Press(FolderSettings.c1BCancel)
         Drag(CellAt(frm.c1gStage, 1, 1), CellAt(frm.c1gBookmarks, 1, 6))
         FolderSettings.c1FolderName.Text = "Later"
         FolderSettings.c1BSaveExit.PerformClick()
         Assert.AreEqual({"Beta"}, Titles(clsPrimeFolderManager.Instance.GetPrimeFolder(1, 6).FolderId))
         Assert.IsNull(frm.c1gStage(1, 1))
+
+        ' A found page, not staged, from column 4.
+        frm.c1bRefreshURLs.PerformClick()
+        Drag(CellAt(frm.c1gStage, 2, 4), CellAt(frm.c1gBookmarks, 1, 7))
+        FolderSettings.c1FolderName.Text = "Found"
+        FolderSettings.c1BSaveExit.PerformClick()
+        Assert.AreEqual({"Gamma"}, Titles(clsPrimeFolderManager.Instance.GetPrimeFolder(1, 7).FolderId))
+        Assert.AreEqual({"Alpha", "Beta", Nothing, Nothing}, {frm.c1gStage(0, 4), frm.c1gStage(1, 4), frm.c1gStage(2, 4), frm.c1gStage(2, 5)})
     End Sub
 
     <Test>
