@@ -639,7 +639,7 @@ Public Class frmMain
 
         ElseIf e.Button = Windows.Forms.MouseButtons.Left Then
 
-            If Not String.IsNullOrEmpty(Me.c1gBookmarks.Item(Me.c1gBookmarks.Row, Me.c1gBookmarks.Col).ToString.Trim) Then
+            If Not IsNothing(clickedFolder) AndAlso Not String.IsNullOrEmpty(Me.c1gBookmarks.Item(Me.c1gBookmarks.Row, Me.c1gBookmarks.Col).ToString.Trim) Then
                 frmTree.Instance.FolderID = clickedFolder.FolderId
                 frmTree.Instance.ShowTree()
             End If
@@ -812,9 +812,10 @@ Public Class frmMain
 
                     Case "PropertyName"
                         ' Only the first property after StartObject sets Token; a name that is not
-                        ' a Tokens member makes Enum.Parse throw, and that ends the scan.
+                        ' a Tokens member leaves Token as it was.
                         If startObj Then
-                            Token = [Enum].Parse(GetType(Tokens), reader.Value.ToString, True)
+                            Dim named As Tokens
+                            If [Enum].TryParse(reader.Value.ToString, True, named) Then Token = named
                             startObj = False
                         End If
                         propName = reader.Value.ToString
@@ -836,7 +837,7 @@ Public Class frmMain
                         ' index 2, the list adds B, then both lists are emptied for the next tab.
                         If Token = Tokens.url And propName = "index" Then
                             Dim index As Integer = Integer.Parse(reader.Value)
-                            AddToUrlList(ffJSON_Titles(index - 1), ffJSON(index - 1))
+                            If index >= 1 And index <= ffJSON.Count Then AddToUrlList(ffJSON_Titles(index - 1), ffJSON(index - 1))
                             ffJSON_Titles.Clear()
                             ffJSON.Clear()
                         End If
@@ -1123,8 +1124,9 @@ Public Class frmMain
         End If
 
         Dim strType As String
-        ' The Tags category falls to Case Else and looks for a bookmark titled "Error".
         Select Case SearchType
+            Case frmMain.SearchTypes.Tags
+                strType = "Tags"
             Case frmMain.SearchTypes.Search
                 strType = "Search"
             Case frmMain.SearchTypes.Shopping
@@ -1286,8 +1288,8 @@ Public Class frmMain
                     Continue For
                 End If
 
-                ' A later window that throws clears what an earlier focused window set, because
-                ' the Catch resets DisplayedPage and Handled.
+                ' The loop ends at the focused window that gives a position, so no later window
+                ' that throws can clear it through the Catch.
                 IE = browser
 
 
@@ -1320,6 +1322,7 @@ Public Class frmMain
                                 frmTree.Instance.Visible = False
 
                                 Handled = True
+                                Exit For
                             End If
                         End If
                     End If
@@ -1422,11 +1425,11 @@ Public Class frmMain
                 If ForegroundHwnd = hWndT Then
                     Try
                         ' The conversation is created once and kept in client; later ticks reuse
-                        ' it.
+                        ' it, and connect it again while it is not connected.
                         If client Is Nothing Then
                             client = New DdeClient("FireFox", "WWW_GetWindowInfo", Me)
-                            client.Connect()
                         End If
+                        If Not client.IsConnected Then client.Connect()
 
                         Dim result As String = ""
                         If client.IsConnected Then
@@ -1550,6 +1553,8 @@ Public Class frmMain
             Dim rkApp As RegistryKey = rkReg.CreateSubKey("Search-n-Mark")
 
             Dim intSavedOpacity As Integer = rkApp.GetValue("Opacity", 100)
+            rkApp.Close()
+            rkReg.Close()
             Me.Opacity = 0.1 + (intSavedOpacity / 100)
             frmTree.Instance.Visible = False
             frmPrimeFolderSettings.Instance.Visible = False
@@ -1775,8 +1780,10 @@ Public Class frmMain
 
                     Next
                 End If
-            ' Tree bookmarks are moved to the top level of the drop folder and saved one by one.
+            ' Tree bookmarks are moved to the top level of the drop folder and saved one by one;
+            ' an empty cell takes none of them.
             Case DragInfo.DragSource.TreeBookmark
+                If droppedFolder Is Nothing Then Exit Select
                 For Each Bookmark As clsBookmark In dragInfo.Bookmarks
                     Bookmark.PrimeFolderId = droppedFolder.FolderId
                     Bookmark.ParentId = 0

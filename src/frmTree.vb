@@ -28,7 +28,8 @@ Public Class frmTree
     Private WithEvents abc As SubClassing
     ''' <summary>
     ''' Set to True by Timer1's tick once the pointer has stayed over a node. While it is True, the
-    ''' next DragOver, MouseMove or left click in a node's expand band expands that node.
+    ''' next DragOver, MouseMove or left click in a node's expand band expands that node and clears
+    ''' it.
     ''' </summary>
     Private bHovering As Boolean = False
     ''' <summary>
@@ -194,11 +195,12 @@ Public Class frmTree
     Private Sub OrderBookmarks(ByRef nodes As TreeNodeCollection)
         Dim nd, ndPrev, ndFollow As TreeNode
         Dim i As Integer
-        ' With exactly two items, only the second is bumped, to the first plus 100; for example,
-        ' 300 and 200 become 300 and 400.
+        ' With exactly two items, only the second is bumped, to the first plus 100, and saved; for
+        ' example, 300 and 200, or 300 and 300, become 300 and 400.
         If nodes.Count = 2 Then
-            If nodes.Item(0).Tag.SortOrder > nodes.Item(1).Tag.SortOrder Then
+            If nodes.Item(0).Tag.SortOrder >= nodes.Item(1).Tag.SortOrder Then
                 nodes.Item(1).Tag.SortOrder = nodes.Item(0).Tag.SortOrder + 100
+                nodes.Item(1).Tag.Save()
             End If
         ElseIf nodes.Count > 1 Then
             For i = 1 To nodes.Count - 1
@@ -429,14 +431,21 @@ Public Class frmTree
                 Next
 
             ' A move inside this tree removes every existing node for the id and re-adds it at the
-            ' drop point. AddNode saves the new parent fields, so AddBookmark is not called here.
+            ' drop point with its stored children. AddNode saves the new parent fields, so
+            ' AddBookmark is not called here. An item dropped on itself or inside itself stays.
             Case DragInfo.DragSource.TreeBookmark
                 For Each b As clsBookmark In di.Bookmarks
+                    Dim up As TreeNode = tn
+                    While up IsNot Nothing AndAlso up.Name <> b.Id.ToString
+                        up = up.Parent
+                    End While
+                    If up IsNot Nothing Then Continue For
                     Dim orig() As TreeNode = tvFavs.Nodes.Find(b.Id.ToString, True)
                     For Each d As TreeNode In orig
                         d.Remove()
                     Next
                     AddNode(b, tn)
+                    LoadChildren(b.Id)
                 Next
         End Select
 
@@ -455,6 +464,7 @@ Public Class frmTree
             If bHovering Then
                 tn.Expand()
                 Timer1.Enabled = False
+                bHovering = False
             ElseIf Not tn.IsExpanded Then
                 Timer1.Enabled = True
             End If
@@ -595,13 +605,14 @@ Public Class frmTree
                 End If
                 Dim bmNew As New clsBookmark
                 bmNew.ParentId = iParentFolder
-                bmNew.PrimeFolderId = FolderID
+                If iParentFolder = 0 Then bmNew.PrimeFolderId = FolderID
                 bmNew.Title = strFolderName
                 bmNew.Type = clsBookmark.BookmarkTypes.Folder
                 bmg.AddBookmark(bmNew, False)
                 Dim tn As New TreeNode
                 tn.Name = bmNew.Id.ToString
                 tn.Text = strFolderName
+                tn.Tag = bmNew
                 If tnSelected Is Nothing Then
                     tvFavs.Nodes.Add(tn)
                 Else
@@ -659,7 +670,7 @@ Public Class frmTree
                 End If
                 Dim tnDList As TreeNode() = tvFavs.Nodes.Find(strBmId, True)
                 For Each tnD As TreeNode In tnDList
-                    tnD.Remove()
+                    If IsNothing(bmSource) OrElse Not bmSource.Locked Then tnD.Remove()
                 Next
             End If
         Next
@@ -806,7 +817,8 @@ Public Class frmTree
             Dim oq As New Queue(Of clsBookmark)
             Dim bmg As clsBookmarkManager = clsBookmarkManager.Instance
             ' Stores each item first so it gets an id. PrimeFolderId is zeroed here, and top-level
-            ' items get FolderID back when placed below.
+            ' items get FolderID back when placed below, or the folder of the selected node as their
+            ' parent when it is inside one.
             For Each b As clsBookmark In lb
                 b.PrimeFolderId = 0
                 bmg.AddBookmark(b, False)
@@ -830,6 +842,7 @@ Public Class frmTree
                 Dim tn As New TreeNode
                 tn.Name = b.Id.ToString
                 tn.Text = b.Title
+                tn.Tag = b
                 If b.Type = clsBookmark.BookmarkTypes.Folder Then
                     tn.ImageIndex = 0
                     tn.SelectedImageIndex = 0
@@ -845,9 +858,10 @@ Public Class frmTree
                             tvFavs.Nodes.Insert(tnSelected.Index, tn)
                         Else
                             tnSelected.Parent.Nodes.Insert(tnSelected.Index, tn)
+                            b.ParentId = Integer.Parse(tnSelected.Parent.Name)
                         End If
                     End If
-                    b.PrimeFolderId = FolderID
+                    If b.ParentId = 0 Then b.PrimeFolderId = FolderID
                 Else
                     Dim tnFL() As TreeNode = tvFavs.Nodes.Find(b.ParentId.ToString, True)
                     If tnFL.Length = 0 Then
@@ -960,6 +974,7 @@ Public Class frmTree
                     If bHovering Then
                         tn.Expand()
                         Timer1.Enabled = False
+                        bHovering = False
                     ElseIf Not tn.IsExpanded Then
                         Timer1.Enabled = True
                     End If
@@ -1028,6 +1043,7 @@ Public Class frmTree
                 If bHovering Then
                     tn.Expand()
                     Timer1.Enabled = False
+                    bHovering = False
                 ElseIf Not tn.IsExpanded Then
                     Timer1.Enabled = True
                 End If

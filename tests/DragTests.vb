@@ -77,6 +77,26 @@ Public Class DragTests
         Assert.AreEqual("Docs(Home,Blog),Spec", TreeTitles(Tree.tvFavs.Nodes))
         Tree.ShowTree()
         Assert.AreEqual("Docs(Home,Blog),Spec", TreeTitles(Tree.tvFavs.Nodes))
+
+        ' A folder dropped inside itself stays; dropped elsewhere, it keeps its items.
+        Tree.tvFavs.ExpandAll()
+        DragNode(Node(docs.Id), At(Node(home.Id)))
+        Assert.AreEqual({work.FolderId, 0}, Stored(docs))
+        DragNode(Node(docs.Id), At(Node(spec.Id)))
+        Assert.AreEqual("Spec,Docs(Home,Blog)", TreeTitles(Tree.tvFavs.Nodes))
+
+        ' A new folder, and a copy pasted above it, take drops.
+        Tree.tvFavs.SelectedNode = Node(spec.Id)
+        Answering(Sub() Tree.NewFolderToolStripMenuItem.PerformClick(), Typing("Later"))
+        DragNode(Node(spec.Id), At(Tree.tvFavs.Nodes(0)))
+        Tree.tvFavs.SelectedNode = Node(blog.Id)
+        Tree.CopyToolStripMenuItem.PerformClick()
+        Tree.tvFavs.SelectedNode = Tree.tvFavs.Nodes(0)
+        Tree.PasteToolStripMenuItem.PerformClick()
+        Tree.tvFavs.ExpandAll()
+        DragNode(Node(home.Id), At(Tree.tvFavs.Nodes(0)))
+        Tree.ShowTree()
+        Assert.AreEqual("Blog,Home,Later(Spec),Docs(Blog)", TreeTitles(Tree.tvFavs.Nodes))
     End Sub
 
     <Test>

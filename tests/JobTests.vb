@@ -146,7 +146,25 @@ Public Class JobTests
         Assert.IsTrue(Tree.Visible)
         Assert.AreEqual(1, Tree.FolderID)
         Assert.AreEqual("Search(DuckDuckGo,Bing),Shop(eBay),Social(Reddit),Wiki(Wikipedia)", TreeTitles(Tree.tvFavs.Nodes))
+
+        ' Resting left of a folder's name expands it after the tree's timer ticks; the next folder
+        ' waits for a tick of its own.
+        Dim band As Func(Of TreeNode, String) = Function(n) Place(Tree, New Point(13, Tree.tvFavs.Top + n.Bounds.Y + n.Bounds.Height \ 2))
+        Pointer("mousemove --sync " & band(Tree.tvFavs.Nodes(0)) & " sleep 1.8 mousemove_relative 1 0")
+        Assert.IsTrue(Tree.tvFavs.Nodes(0).IsExpanded)
+        Pointer("mousemove --sync " & band(Tree.tvFavs.Nodes(1)) & " mousemove_relative 1 0")
+        Assert.IsFalse(Tree.tvFavs.Nodes(1).IsExpanded)
         Tree.Visible = False
+
+        ' Right of the last column, with that folder still selected, a click opens nothing and
+        ' throws nothing, which Windows would show as an unhandled exception.
+        Dim thrown As New List(Of String)
+        Dim record As New Threading.ThreadExceptionEventHandler(Sub(sender, e) thrown.Add(e.Exception.Message))
+        AddHandler Application.ThreadException, record
+        Pointer("mousemove --sync " & Place(frm.c1gBookmarks, New Point(frm.c1gBookmarks.Width - 4, 8)) & " click 1")
+        RemoveHandler Application.ThreadException, record
+        Assert.IsEmpty(thrown)
+        Assert.IsFalse(Tree.Visible)
     End Sub
 
     <Test>
@@ -192,6 +210,16 @@ Public Class JobTests
 
         Tree.ShowTree()
         Assert.AreEqual("Docs(Spec),Docs(Spec),Home", TreeTitles(Tree.tvFavs.Nodes))
+
+        ' Pasted, or made, beside an item inside a folder, they are kept in that folder.
+        Tree.tvFavs.SelectedNode = Tree.tvFavs.Nodes(2)
+        Tree.CopyToolStripMenuItem.PerformClick()
+        Tree.tvFavs.SelectedNode = node(spec.Id)
+        Tree.PasteToolStripMenuItem.PerformClick()
+        Answering(Sub() Tree.NewFolderToolStripMenuItem.PerformClick(), Typing("Inner"))
+        Assert.AreEqual("Docs(Home,Inner,Spec),Docs(Spec),Home", TreeTitles(Tree.tvFavs.Nodes))
+        Tree.ShowTree()
+        Assert.AreEqual("Docs(Spec,Inner,Home),Docs(Spec),Home", TreeTitles(Tree.tvFavs.Nodes))
         Tree.Visible = False
     End Sub
 
@@ -218,6 +246,13 @@ Public Class JobTests
         frm.c1bRefreshURLs.PerformClick()
         frm.c1bClearStage.PerformClick()
         Assert.IsNull(frm.c1gStage(0, 4))
+
+        ' A tab's extData object of its own, and a tab whose index is past its entries, stop no later tab.
+        File.WriteAllText(session, "({""windows"":[{""tabs"":[{""entries"":[{""url"":""http://c.example/"",""title"":""Gamma""}],""index"":1,""extData"":{""group"":""1""}}," &
+                                   "{""entries"":[{""url"":""http://d.example/"",""title"":""Delta""}],""index"":2},{""entries"":[{""url"":""http://e.example/"",""title"":""Epsilon""}],""index"":1}]}]})")
+        frm.c1bRefreshURLs.PerformClick()
+        Assert.AreEqual({"Gamma", "Epsilon"}, {frm.c1gStage(0, 4), frm.c1gStage(1, 4)})
+        Assert.AreEqual(-1, frm.c1gStage.FindRow("Delta", 0, 4, True, True, False))
     End Sub
 
     <Test>
@@ -228,10 +263,14 @@ Public Class JobTests
         frm.C1Button1.PerformClick()
         Assert.AreEqual("http://page.example/", clsBookmarkManager.Instance.GetPrimeBookmarks(3).Single().Url)
 
+        Dim shown As Integer = frm.ActiveStage
         Drag(Place(frm.C1Button3, New Point(10, 10)), CellAt(frm.c1gBookmarks, 0, 4))
-        MainWindow()
         Dim filed As clsBookmark = clsBookmarkManager.Instance.GetPrimeBookmarks(work.FolderId).Single()
         Assert.AreEqual({"Page", "http://page.example/", 0}, {filed.Title, filed.Url, filed.ParentId})
+        ' A drop made before Timer2's three seconds leaves the layout as it is.
+        Pump(3500)
+        Assert.AreEqual(shown, frm.ActiveStage)
+        MainWindow()
     End Sub
 
     <Test>
@@ -249,6 +288,13 @@ Public Class JobTests
         Invoke(frm, "LinkLabel6_LinkClicked", frm.LinkLabel6, Nothing)
         Assert.AreEqual({"https://www.ebay.com/sch/i.html?_nkw=%22red+shoes%22"}, OpenedAddresses(1))
         Assert.AreEqual({Color.Red, Color.Red, Color.Blue}, {frm.LinkLabel1.LinkColor, frm.LinkLabel7.LinkColor, frm.LinkLabel3.LinkColor})
+
+        Bookmark("Tagged", "https://tags.example/?q=TEST", 0, Bookmark("Tags", Nothing, 1).Id)
+        File.WriteAllText(TestRunner.OpenedLog, "")
+        Expect("https://tags.example/?q=%22red+shoes%22")
+        Invoke(frm, "llbTags_LinkClicked", frm.llbTags, Nothing)
+        frm.c1BSearch.PerformClick()
+        Assert.AreEqual({"https://tags.example/?q=%22red+shoes%22"}, OpenedAddresses(1))
     End Sub
 
     <Test>
