@@ -77,6 +77,26 @@ Public Class DragTests
         Assert.AreEqual("Docs(Home,Blog),Spec", TreeTitles(Tree.tvFavs.Nodes))
         Tree.ShowTree()
         Assert.AreEqual("Docs(Home,Blog),Spec", TreeTitles(Tree.tvFavs.Nodes))
+
+        ' A folder dropped inside itself stays; dropped elsewhere, it keeps its items.
+        Tree.tvFavs.ExpandAll()
+        DragNode(Node(docs.Id), At(Node(home.Id)))
+        Assert.AreEqual({work.FolderId, 0}, Stored(docs))
+        DragNode(Node(docs.Id), At(Node(spec.Id)))
+        Assert.AreEqual("Spec,Docs(Home,Blog)", TreeTitles(Tree.tvFavs.Nodes))
+
+        ' A new folder, and a copy pasted above it, take drops.
+        Tree.tvFavs.SelectedNode = Node(spec.Id)
+        Answering(Sub() Tree.NewFolderToolStripMenuItem.PerformClick(), Typing("Later"))
+        DragNode(Node(spec.Id), At(Tree.tvFavs.Nodes(0)))
+        Tree.tvFavs.SelectedNode = Node(blog.Id)
+        Tree.CopyToolStripMenuItem.PerformClick()
+        Tree.tvFavs.SelectedNode = Tree.tvFavs.Nodes(0)
+        Tree.PasteToolStripMenuItem.PerformClick()
+        Tree.tvFavs.ExpandAll()
+        DragNode(Node(home.Id), At(Tree.tvFavs.Nodes(0)))
+        Tree.ShowTree()
+        Assert.AreEqual("Blog,Home,Later(Spec),Docs(Blog)", TreeTitles(Tree.tvFavs.Nodes))
     End Sub
 
     <Test>
@@ -108,11 +128,22 @@ Public Class DragTests
         Assert.AreEqual({"Alpha", "Gamma"}, Titles(news.FolderId))
         Assert.AreEqual({Nothing, Nothing, "Beta", Nothing}, {frm.c1gStage(0, 1), frm.c1gStage(0, 2), frm.c1gStage(1, 1), frm.c1gStage(2, 1)})
 
+        ' Cancelled once, then dropped again.
+        Drag(CellAt(frm.c1gStage, 1, 1), CellAt(frm.c1gBookmarks, 1, 6))
+        Press(FolderSettings.c1BCancel)
         Drag(CellAt(frm.c1gStage, 1, 1), CellAt(frm.c1gBookmarks, 1, 6))
         FolderSettings.c1FolderName.Text = "Later"
         FolderSettings.c1BSaveExit.PerformClick()
         Assert.AreEqual({"Beta"}, Titles(clsPrimeFolderManager.Instance.GetPrimeFolder(1, 6).FolderId))
         Assert.IsNull(frm.c1gStage(1, 1))
+
+        ' A found page, not staged, from column 4.
+        frm.c1bRefreshURLs.PerformClick()
+        Drag(CellAt(frm.c1gStage, 2, 4), CellAt(frm.c1gBookmarks, 1, 7))
+        FolderSettings.c1FolderName.Text = "Found"
+        FolderSettings.c1BSaveExit.PerformClick()
+        Assert.AreEqual({"Gamma"}, Titles(clsPrimeFolderManager.Instance.GetPrimeFolder(1, 7).FolderId))
+        Assert.AreEqual({"Alpha", "Beta", Nothing, Nothing}, {frm.c1gStage(0, 4), frm.c1gStage(1, 4), frm.c1gStage(2, 4), frm.c1gStage(2, 5)})
     End Sub
 
     <Test>
