@@ -31,7 +31,7 @@ Public Class frmPrimeFolderSettings
     ''' focus does not hide it.
     ''' </summary>
     Private m_boolMessage As Boolean = False
-    Private WithEvents abc As SubClassing
+    Private WithEvents oSubclass As SubClassing
 #End Region
 
 #Region "Form Properties"
@@ -119,7 +119,7 @@ Public Class frmPrimeFolderSettings
 #Region "Form Events"
     Private Sub frmPrimeFolderSettings_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Unhooks the window procedure installed in Load before the handle goes away.
-        abc.ReleaseHandle()
+        oSubclass.ReleaseHandle()
     End Sub
 
     Private Sub frmPrimeFolderSettings_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -131,8 +131,8 @@ Public Class frmPrimeFolderSettings
         showPos.Y = showPos.Y - 2
         Me.Location = showPos
         ' Hooked here because the handle exists once Load runs.
-        abc = New SubClassing(Me.Handle)
-        abc.SubClass = True
+        oSubclass = New SubClassing(Me.Handle)
+        oSubclass.SubClass = True
     End Sub
 
     Public Sub Clear()
@@ -175,11 +175,11 @@ Public Class frmPrimeFolderSettings
 #End Region
 
 #Region "SubClassing Functions"
-    Private Sub abc_CallBackProc(ByRef m As System.Windows.Forms.Message) Handles abc.CallBackProc
+    Private Sub oSubclass_CallBackProc(ByRef m As System.Windows.Forms.Message) Handles oSubclass.CallBackProc
         ' Message 134 with both parameters zero unhooks the window and hides the form; every other
         ' message is ignored here.
         If m.Msg = 134 AndAlso m.LParam = 0 And m.WParam = 0 Then
-            abc.ReleaseHandle()
+            oSubclass.ReleaseHandle()
             Me.Visible = False
         End If
     End Sub

@@ -25,7 +25,7 @@ Public Class frmTree
     ''' Built in Load from the form's own window handle. Its CallBackProc event can hide the popup,
     ''' and FormClosing calls ReleaseHandle on it.
     ''' </summary>
-    Private WithEvents abc As SubClassing
+    Private WithEvents oSubclass As SubClassing
     ''' <summary>
     ''' Set to True by Timer1's tick once the pointer has stayed over a node. While it is True, the
     ''' next DragOver, MouseMove or left click in a node's expand band expands that node and clears
@@ -83,10 +83,10 @@ Public Class frmTree
     End Sub
 
     ''' <summary>
-    ''' Stops abc from handling this window's messages before the window goes away.
+    ''' Stops oSubclass from handling this window's messages before the window goes away.
     ''' </summary>
     Private Sub frmTree_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        abc.ReleaseHandle()
+        oSubclass.ReleaseHandle()
     End Sub
 
     ''' <summary>
@@ -106,8 +106,8 @@ Public Class frmTree
         p.Y = p.Y - 2
         Me.Location = p
         ' Reading Me.Handle forces the window to exist, so subclassing can start from Load.
-        abc = New SubClassing(Me.Handle)
-        abc.SubClass = True
+        oSubclass = New SubClassing(Me.Handle)
+        oSubclass.SubClass = True
 
     End Sub
 
@@ -290,13 +290,13 @@ Public Class frmTree
     End Sub
 
     ''' <summary>
-    ''' Receives the messages that abc passes on. On message 134 with both parameters zero, it stops
-    ''' subclassing and hides the popup.
+    ''' Receives the messages that oSubclass passes on. On message 134 with both parameters zero,
+    ''' it stops subclassing and hides the popup.
     ''' </summary>
-    Private Sub abc_CallBackProc(ByRef m As System.Windows.Forms.Message) Handles abc.CallBackProc
+    Private Sub oSubclass_CallBackProc(ByRef m As System.Windows.Forms.Message) Handles oSubclass.CallBackProc
         If m.Msg = 134 Then
             If m.LParam = 0 And m.WParam = 0 Then
-                abc.ReleaseHandle()
+                oSubclass.ReleaseHandle()
                 Me.Visible = False
             End If
         End If
