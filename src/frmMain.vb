@@ -508,7 +508,7 @@ Public Class frmMain
     ''' Toggles the staging view; leaving it restores whatever layout was active before, because
     ''' ToggleStage recorded it in PreviousStage.
     ''' </summary>
-    Private Sub C1Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c1bShowStage.Click
+    Private Sub c1bShowStage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c1bShowStage.Click
         If ActiveStage = Stages.Staged Then
             ToggleStage(PreviousStage)
         Else

@@ -938,7 +938,7 @@ Public Class frmTree
     ''' Handles the form's own MouseLeave, not the tree's, and hides the form that contains the
     ''' tree.
     ''' </summary>
-    Private Sub frmFavs_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.MouseLeave
+    Private Sub frmTree_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.MouseLeave
         If Not bRenaming And Not bOpenMenu And Not bDragging Then
             tvFavs.Parent.Visible = False
         End If
