@@ -742,7 +742,7 @@ Public Class frmMain
                 Dim hr As Integer = AccessibleObjectFromWindow(retVal, id, riid, doc)
 
                 Dim url As String = ""
-                Dim s3 As String = ""
+                Dim title As String = ""
 
                 Dim sao As New SystemAccessibleObject(doc, 0)
                 For Each a As SystemAccessibleObject In sao.Children
@@ -758,9 +758,9 @@ Public Class frmMain
                 Dim sb As New StringBuilder(textLen + 1)
                 GetWindowText(lHwnd, sb, sb.Capacity)
                 ' The browser suffix is removed so that only the page title is stored.
-                s3 = sb.ToString.Replace(" - Google Chrome", "")
+                title = sb.ToString.Replace(" - Google Chrome", "")
 
-                AddToUrlList(s3, url)
+                AddToUrlList(title, url)
 
                 lHwnd3 = lHwnd
                 lHwnd4 = retVal

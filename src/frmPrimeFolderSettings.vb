@@ -357,40 +357,40 @@ Public Class frmPrimeFolderSettings
             ElseIf dictPendingUrls.Count = 1 Then  'if a single row is dragged from Stage Grid just process that entry
                 ' The single pending URL and its title are the only keys used to find the staged
                 ' row to clear.
-                Dim iName As String = dictPendingUrls.Keys(0)
-                Dim iRow2, iFind, i As Integer
-                Dim iRed As Integer
+                Dim strUrl As String = dictPendingUrls.Keys(0)
+                Dim iTitleRow, iUrlRow, i As Integer
+                Dim iLastRow As Integer
                 Dim row As Integer
                 'Determine the end row position by taking the last row and subtracting 1
                 row = frmMain.c1gStage.Rows.Count
-                iRed = CInt(CDbl(row.ToString) - 1)
-                For i = 0 To iRed
+                iLastRow = CInt(CDbl(row.ToString) - 1)
+                For i = 0 To iLastRow
                     ' Looks for the URL in column 2 and the title in column 1 from row i on, or in
                     ' columns 5 and 4 when neither is staged; a row is cleared only when both
                     ' searches land on it, and the search ends when either finds nothing.
-                    iFind = frmMain.c1gStage.FindRow(iName, i, 2, True, True, False)
-                    iRow2 = frmMain.c1gStage.FindRow(dictPendingUrls(iName), i, 1, True, True, False)
-                    If iFind = -1 And iRow2 = -1 Then
-                        iFind = frmMain.c1gStage.FindRow(iName, i, 5, True, True, False)
-                        iRow2 = frmMain.c1gStage.FindRow(dictPendingUrls(iName), i, 4, True, True, False)
+                    iUrlRow = frmMain.c1gStage.FindRow(strUrl, i, 2, True, True, False)
+                    iTitleRow = frmMain.c1gStage.FindRow(dictPendingUrls(strUrl), i, 1, True, True, False)
+                    If iUrlRow = -1 And iTitleRow = -1 Then
+                        iUrlRow = frmMain.c1gStage.FindRow(strUrl, i, 5, True, True, False)
+                        iTitleRow = frmMain.c1gStage.FindRow(dictPendingUrls(strUrl), i, 4, True, True, False)
                     End If
-                    If iFind = -1 Or iRow2 = -1 Then Exit For
+                    If iUrlRow = -1 Or iTitleRow = -1 Then Exit For
                     'Remove folder entry and note the column position since the position could be different
-                    If iRow2 = iFind Then
+                    If iTitleRow = iUrlRow Then
                         ' Checks the left half (title in 1, URL in 2) first, then the right half
                         ' (title in 4, URL in 5), clearing only the half that matched.
-                        If frmMain.c1gStage(iRow2, 1) = dictPendingUrls(iName) And frmMain.c1gStage(iRow2, 2) = iName Then
-                            frmMain.c1gStage.Clear(1, iRow2, 0, iRow2, 2)
+                        If frmMain.c1gStage(iTitleRow, 1) = dictPendingUrls(strUrl) And frmMain.c1gStage(iTitleRow, 2) = strUrl Then
+                            frmMain.c1gStage.Clear(1, iTitleRow, 0, iTitleRow, 2)
                             Exit For
-                        ElseIf frmMain.c1gStage(iRow2, 4) = dictPendingUrls(iName) And frmMain.c1gStage(iRow2, 5) = iName Then
-                            frmMain.c1gStage.Clear(1, iRow2, 4, iRow2, 5)
+                        ElseIf frmMain.c1gStage(iTitleRow, 4) = dictPendingUrls(strUrl) And frmMain.c1gStage(iTitleRow, 5) = strUrl Then
+                            frmMain.c1gStage.Clear(1, iTitleRow, 4, iTitleRow, 5)
                             Exit For
                         End If
                     Else
                         ' Hits on different rows move the search past the earlier one: URL at row
                         ' 7 and title at row 3 set i to 4, and the loop step starts the next
                         ' search at 5.
-                        i = (Math.Min(iFind, iRow2)) + 1
+                        i = (Math.Min(iUrlRow, iTitleRow)) + 1
                     End If
                 Next
             End If

@@ -41,8 +41,8 @@ Public Class frmSettings
         End If
 
         nOpacity = CInt(frmMain.Opacity * 100)
-        Dim value1 As Integer = CInt(oRegKey.GetValue("Opacity", 100))
-        OpacityTrackBar.Value = value1
+        Dim intSavedOpacity As Integer = CInt(oRegKey.GetValue("Opacity", 100))
+        OpacityTrackBar.Value = intSavedOpacity
         oRegKey.Close()
         oReg.Close()
     End Sub

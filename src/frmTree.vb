@@ -966,10 +966,10 @@ Public Class frmTree
             Dim p As Point = PointToClient(Cursor.Position)
             Dim tn As TreeNode = tvFavs.GetNodeAt(p)
             If Not IsNothing(tn) Then
-                Dim intChar, ixStart As Integer
+                Dim intDepth, ixStart As Integer
                 Dim strPath() As String = tn.FullPath.Split(CChar(tvFavs.PathSeparator))
-                intChar = strPath.Count - 1
-                ixStart = intChar * 19 + 26
+                intDepth = strPath.Count - 1
+                ixStart = intDepth * 19 + 26
                 If p.X > ixStart And p.X < ixStart + 13 Then
                     If bHovering Then
                         tn.Expand()
@@ -1035,10 +1035,10 @@ Public Class frmTree
         Dim p As Point = PointToClient(Cursor.Position)
         Dim tn As TreeNode = tvFavs.GetNodeAt(p)
         If Not IsNothing(tn) Then
-            Dim intChar, ixStart As Integer
+            Dim intDepth, ixStart As Integer
             Dim strPath() As String = tn.FullPath.Split(CChar(tvFavs.PathSeparator))
-            intChar = strPath.Count - 1
-            ixStart = intChar * 2 * 9 + 9
+            intDepth = strPath.Count - 1
+            ixStart = intDepth * 2 * 9 + 9
             If p.X > ixStart And p.X < ixStart + 9 Then
                 If bHovering Then
                     tn.Expand()
