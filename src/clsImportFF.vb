@@ -290,7 +290,7 @@ Public Class clsImportFF
         strTemp = strTemp.Replace("&amp;", "&")
         strTemp = strTemp.Replace("&lt;", "<")
         strTemp = strTemp.Replace("&gt;", ">")
-        strTemp = strTemp.Replace("&quot;", Chr(34))
+        strTemp = strTemp.Replace("&quot;", ControlChars.Quote)
 
         Return strTemp
 
@@ -422,7 +422,7 @@ Public Class clsImportFF
         Dim sqlFFConnect As SQLite.SQLiteConnection
 
         Dim strQuery As String
-        Dim intParentId As String
+        Dim intParentId As Integer
 
         strQuery = "SELECT b.id as FavID, b.parent as FavParent, b.Type as FavType, b.Title as FavTitle, " & _
             "p.URL as FavURL, i.URL as FavIcon FROM moz_bookmarks b " & _
@@ -454,15 +454,11 @@ Public Class clsImportFF
                             Dim strTitle As String
                             Dim strURL As String
                             Dim strIcon As String
-                            Dim strProfilePic As String
 
 
                             If reader.Item("FavType").ToString = "2" Then
                                 'We've got a subfolder.
                                 intParentId = AddFolder(intNewParent, reader.Item("FavTitle").ToString)
-                                ' intParentId is a String, so the id returned by AddFolder is
-                                ' converted to text and back to Integer here by implicit
-                                ' conversion.
                                 Me.ReadBookmarks3(Integer.Parse(reader.Item("FavID").ToString), intParentId)
                             ElseIf reader.Item("FavType").ToString = "1" Then
                                 'We've got us a bookmark.

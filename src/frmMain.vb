@@ -1083,7 +1083,6 @@ Public Class frmMain
                         bookmark.Title = c1gStage.Item(c1gStage.Row, 1).ToString
                         bookmark.Url = c1gStage.Item(c1gStage.Row, 2).ToString
                         bookmark.Type = clsBookmark.BookmarkTypes.Bookmark
-                        bookmark.Type = clsBookmark.BookmarkTypes.Bookmark
                         dragInfo.Bookmarks.Add(bookmark)
                     End If
                 ElseIf c1gStage.Col = 4 Or c1gStage.Col = 5 Then
@@ -1091,7 +1090,6 @@ Public Class frmMain
                     If Not String.IsNullOrEmpty(c1gStage.Item(c1gStage.Row, 4)) And Not String.IsNullOrEmpty(c1gStage.Item(c1gStage.Row, 5)) Then
                         bookmark.Title = c1gStage.Item(c1gStage.Row, 4).ToString
                         bookmark.Url = c1gStage.Item(c1gStage.Row, 5).ToString
-                        bookmark.Type = clsBookmark.BookmarkTypes.Bookmark
                         bookmark.Type = clsBookmark.BookmarkTypes.Bookmark
                         dragInfo.Bookmarks.Add(bookmark)
                     End If
@@ -1501,8 +1499,7 @@ Public Class frmMain
 
                         opClient.Disconnect()
 
-                        Dim _
-                            values() As String = DecodeCSV(result)
+                        Dim values() As String = DecodeCSV(result)
 
                         ' The second decoded value is the window title; the "Opera - [" prefix and
                         ' every "]" character are removed from it.

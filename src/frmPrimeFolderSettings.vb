@@ -196,7 +196,7 @@ Public Class frmPrimeFolderSettings
         If Not IsNothing(fldr) Then
             ' Colours are stored as ARGB integer text and converted back implicitly here; an empty
             ' value leaves the name box's current colour or font as it was.
-            FolderType = Integer.Parse(fldr.FolderType)
+            FolderType = fldr.FolderType
             c1FolderName.Text = fldr.FolderName
 
             C1BackColor.Text = fldr.BackColor
@@ -350,8 +350,8 @@ Public Class frmPrimeFolderSettings
                 For Each pUrl As String In dictPendingUrls.Keys
                     Dim i As Integer
                     For i = 0 To frmMain.c1gStage.Rows.Count - 1
-                        If frmMain.c1gStage.GetCellCheck(i, 0) = C1.Win.C1FlexGrid.CheckEnum.Checked Then frmMain.c1gStage.Clear(1, i, 0, i, 2)
-                        If frmMain.c1gStage.GetCellCheck(i, 3) = C1.Win.C1FlexGrid.CheckEnum.Checked Then frmMain.c1gStage.Clear(1, i, 3, i, 5)
+                        If frmMain.c1gStage.GetCellCheck(i, 0) = C1.Win.C1FlexGrid.CheckEnum.Checked Then frmMain.c1gStage.Clear(C1.Win.C1FlexGrid.ClearFlags.Content, i, 0, i, 2)
+                        If frmMain.c1gStage.GetCellCheck(i, 3) = C1.Win.C1FlexGrid.CheckEnum.Checked Then frmMain.c1gStage.Clear(C1.Win.C1FlexGrid.ClearFlags.Content, i, 3, i, 5)
                     Next
                 Next
             ElseIf dictPendingUrls.Count = 1 Then  'if a single row is dragged from Stage Grid just process that entry
@@ -363,7 +363,7 @@ Public Class frmPrimeFolderSettings
                 Dim row As Integer
                 'Determine the end row position by taking the last row and subtracting 1
                 row = frmMain.c1gStage.Rows.Count
-                iLastRow = CInt(CDbl(row.ToString) - 1)
+                iLastRow = row - 1
                 For i = 0 To iLastRow
                     ' Looks for the URL in column 2 and the title in column 1 from row i on, or in
                     ' columns 5 and 4 when neither is staged; a row is cleared only when both
@@ -380,17 +380,17 @@ Public Class frmPrimeFolderSettings
                         ' Checks the left half (title in 1, URL in 2) first, then the right half
                         ' (title in 4, URL in 5), clearing only the half that matched.
                         If frmMain.c1gStage(iTitleRow, 1) = dictPendingUrls(strUrl) And frmMain.c1gStage(iTitleRow, 2) = strUrl Then
-                            frmMain.c1gStage.Clear(1, iTitleRow, 0, iTitleRow, 2)
+                            frmMain.c1gStage.Clear(C1.Win.C1FlexGrid.ClearFlags.Content, iTitleRow, 0, iTitleRow, 2)
                             Exit For
                         ElseIf frmMain.c1gStage(iTitleRow, 4) = dictPendingUrls(strUrl) And frmMain.c1gStage(iTitleRow, 5) = strUrl Then
-                            frmMain.c1gStage.Clear(1, iTitleRow, 4, iTitleRow, 5)
+                            frmMain.c1gStage.Clear(C1.Win.C1FlexGrid.ClearFlags.Content, iTitleRow, 4, iTitleRow, 5)
                             Exit For
                         End If
                     Else
                         ' Hits on different rows move the search past the earlier one: URL at row
                         ' 7 and title at row 3 set i to 4, and the loop step starts the next
                         ' search at 5.
-                        i = (Math.Min(iUrlRow, iTitleRow)) + 1
+                        i = Math.Min(iUrlRow, iTitleRow) + 1
                     End If
                 Next
             End If

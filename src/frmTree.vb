@@ -804,11 +804,7 @@ Public Class frmTree
     ''' so only a list whose type name carries that same version is found.
     ''' </summary>
     Private Sub PasteToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PasteToolStripMenuItem.Click
-        Dim iParentFolder As Integer
         Dim tnSelected As TreeNode = tvFavs.SelectedNode
-        iParentFolder = -1
-        Dim a As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly
-        Dim s1 As String = a.ToString
         Dim vi As FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
         Dim strListToString As String = String.Format("System.Collections.Generic.List`1[[CalsaVel.clsBookmark, CalsaVel, Version={0}, Culture=neutral, PublicKeyToken=null]]", vi.FileVersion)
         Dim idata As IDataObject = Clipboard.GetDataObject()
