@@ -140,7 +140,7 @@ Friend Module modMain
     Public Function DecodeCSV(ByVal line As String) As String()
         Dim index As Integer = 0
         Dim Length As Integer
-        Dim chArray As New ArrayList
+        Dim separators As New ArrayList
         ' A line feed is added when none is present, or when the first one is at index 0, so the
         ' scan below has a stop character.
         If line.IndexOf(ControlChars.Lf) <= 0 Then
@@ -150,46 +150,46 @@ Friend Module modMain
         ' the line before a quote (an empty first field), so commas inside quoted fields do not
         ' split them.
         Do While line.Chars(index) <> ControlChars.Lf
-            If ((line.Chars(index) = ChrW(44)) AndAlso (index = 0 OrElse line.Chars((index - 1)) = ChrW(34))) AndAlso (line.Chars((index + 1)) = ChrW(34)) Then
-                chArray.Add(index)
+            If line.Chars(index) = ","c AndAlso (index = 0 OrElse line.Chars(index - 1) = ControlChars.Quote) AndAlso line.Chars(index + 1) = ControlChars.Quote Then
+                separators.Add(index)
             End If
             index += 1
         Loop
         ' Drops the last character, the line feed added above, before the fields are cut.
-        line = line.Remove((line.Length - 1))
-        Dim num3 As Integer
-        Dim strArray As New ArrayList
-        num3 = 0
-        Dim num4 As Integer = chArray.Count
-        Dim num2 As Integer = 0
+        line = line.Remove(line.Length - 1)
+        Dim fieldStart As Integer
+        Dim fields As New ArrayList
+        fieldStart = 0
+        Dim separatorCount As Integer = separators.Count
+        Dim separator As Integer = 0
         ' Runs one pass more than there are separators, and that extra pass takes the tail after
         ' the last separator. For example, "a","b,c" has a separator at index 3 and yields "a" and
         ' ,"b,c" with the comma then trimmed.
-        Do While (num2 <= num4)
-            If num2 <> chArray.Count Then
-                Length = CInt(chArray.Item(num2)) - num3
-                strArray.Add(If(line.Substring(num3, Length).StartsWith(","), line.Substring(num3, Length).Remove(0, 1), line.Substring(num3, Length)))
-                num3 = CInt(chArray.Item(num2))
+        Do While separator <= separatorCount
+            If separator <> separators.Count Then
+                Length = CInt(separators.Item(separator)) - fieldStart
+                fields.Add(If(line.Substring(fieldStart, Length).StartsWith(","), line.Substring(fieldStart, Length).Remove(0, 1), line.Substring(fieldStart, Length)))
+                fieldStart = CInt(separators.Item(separator))
             Else
-                strArray.Add(If(line.Substring(num3).StartsWith(","), line.Substring(num3).Remove(0, 1), line.Substring(num3)))
+                fields.Add(If(line.Substring(fieldStart).StartsWith(","), line.Substring(fieldStart).Remove(0, 1), line.Substring(fieldStart)))
             End If
-            num2 += 1
+            separator += 1
         Loop
         index = 0
-        Dim num As Integer = (strArray.Count - 1)
-        Do While (index <= num)
-            Dim item As String = strArray.Item(index).ToString
+        Dim lastField As Integer = fields.Count - 1
+        Do While index <= lastField
+            Dim item As String = fields.Item(index).ToString
             ' Strips one surrounding quote from each end, so the example gives a and b,c.
             If item.StartsWith(ControlChars.Quote, StringComparison.Ordinal) Then
                 item = item.Remove(0, 1)
             End If
             If item.EndsWith(ControlChars.Quote) Then
-                item = item.Remove((item.Length - 1))
+                item = item.Remove(item.Length - 1)
             End If
-            strArray(index) = item
+            fields(index) = item
             index += 1
         Loop
-        Return CType(strArray.ToArray(GetType(String)), String())
+        Return CType(fields.ToArray(GetType(String)), String())
     End Function
 
     ''' <summary>
